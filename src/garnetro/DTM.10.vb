@@ -14,10 +14,10 @@ Partial Public Class DTM
 
         If xReadOnly = True Then
             'ReadOnly ON ⇒ OFF 設定
-            Dim H As New Text.RegularExpressions.Regex("<.*</HEAD.?>", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Singleline)
+            Dim H As New System.Text.RegularExpressions.Regex("<.*</HEAD.?>", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline)
             Dim b(Web.DocumentStream.Length - 1) As Byte
             Web.DocumentStream.Read(b, 0, Web.DocumentStream.Length)
-            xHtmlHead = H.Match(Text.Encoding.GetEncoding(Web.Document.Encoding).GetString(b)).ToString
+            xHtmlHead = H.Match(System.Text.Encoding.GetEncoding(Web.Document.Encoding).GetString(b)).ToString
             Web.Document.Body.SetAttribute("contentEditable", "true")
             xAtrEditable = True
         Else
@@ -26,12 +26,12 @@ Partial Public Class DTM
             Dim m As Text.RegularExpressions.Match
             If xTarget.ExtLow = ".smt" Then
                 ' A .smt file saves only the inner body, with LF turned into CRLF.
-                m = Text.RegularExpressions.Regex.Match(Web.Document.Body.OuterHtml, "<BODY\b[^>]*>(.*?)</BODY>", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Singleline)
+                m = System.Text.RegularExpressions.Regex.Match(Web.Document.Body.OuterHtml, "<BODY\b[^>]*>(.*?)</BODY>", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline)
                 TextBox.Text = m.Groups(1).Value.Replace(vbLf, vbCrLf)
             Else
                 ' Setting contentEditable to false writes that attribute into the BODY tag. It is
                 ' stripped here so the saved page doesn't carry it.
-                TextBox.Text = xHtmlHead & Text.RegularExpressions.Regex.Replace(Web.Document.Body.OuterHtml, "<BODY contentEditable=false", "<BODY", Text.RegularExpressions.RegexOptions.IgnoreCase) & "</HTML>"
+                TextBox.Text = xHtmlHead & System.Text.RegularExpressions.Regex.Replace(Web.Document.Body.OuterHtml, "<BODY contentEditable=false", "<BODY", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</HTML>"
             End If
             Select Case Web.Document.Encoding
                 Case "iso-2022-jp"
@@ -178,11 +178,11 @@ Partial Public Class DTM
                 ' so only text shown in the editor can cross.
                 If xBox(i).Crypt Then
                     If xBox(i).Key = "" Then MsgBox("移動先の暗号鍵を入力してからやり直してください。") : Exit Sub
-                    Using SR = New System.IO.StreamWriter(NewFile, False, Text.Encoding.UTF8)
+                    Using SR = New System.IO.StreamWriter(NewFile, False, System.Text.Encoding.UTF8)
                         SR.Write(EncryptString(TextBox.Text, xBox(i).Key))
                     End Using
                 Else
-                    Using SR = New System.IO.StreamWriter(NewFile, False, Text.Encoding.UTF8)
+                    Using SR = New System.IO.StreamWriter(NewFile, False, System.Text.Encoding.UTF8)
                         SR.Write(TextBox.Text)
                     End Using
                 End If

@@ -8,10 +8,6 @@ Namespace garnetro
 Partial Public Class DTM
     Inherits System.Windows.Forms.Form
 
-    Declare Auto Function SendMessage Lib "user32.dll" _
-        Alias "SendMessage" _
-        (ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wParam As Integer, ByVal lParam() As Integer) As IntPtr
-
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Me.NotifyIcon.Visible = False

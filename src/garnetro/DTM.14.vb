@@ -1,0 +1,437 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Text.RegularExpressions
+
+Namespace garnetro
+Partial Public Class DTM
+    Inherits Form
+
+#Region "付箋の作成・編集・削除"
+    Friend Sub NewStick()
+        Dim i As Integer = xMemo.Max
+        If i >= xMemoAtr.Count Then ExpandMemo(i + 20)
+        Dim wa As Rectangle = Screen.GetWorkingArea(Me)
+        With xMemoAtr(i)
+            .Text = ""
+            .Color = xMemo.LastColor
+            .CreateTime = ""
+            .Adjust = True
+            .Hide = False
+            .TopS = False
+            .TopMost = False
+            .ShowFlg = False
+            .Edit = False
+            .Sort = 0
+            .Locate = New Point(wa.Right - xMemo.WdMinA, wa.Top)
+            .HidePos = .Locate
+        End With
+        InitImage(i)
+        xMemoForm(i) = New Form2
+        xMemoForm(i).Show(i)
+        ' Form3 takes i = Max as a new memo, so Max grows only after the editor is open.
+        xMemoAtr(i).fm3 = New Form3
+        xMemoAtr(i).fm3.Show(i, 0, 0)
+        xMemo.Max += 1
+        LabelDraw(i)
+    End Sub
+
+    Friend Sub EditStick(i As Integer)
+        If xMemoAtr(i).Edit Then
+            xMemoAtr(i).fm3.WindowState = FormWindowState.Normal
+            xMemoAtr(i).fm3.BringToFront()
+            Exit Sub
+        End If
+        Dim sz As Size = TextRenderer.MeasureText(xMemoAtr(i).Text, xMemo.Font)
+        xMemoAtr(i).fm3 = New Form3
+        xMemoAtr(i).fm3.Show(i, sz.Width, sz.Height)
+        LabelDraw(i)
+    End Sub
+
+    Friend Sub DelStick(i As Integer)
+        ' Form3 keeps its memo index, so no memo is removed while one is being edited.
+        If CheckEdit() Then
+            MsgBox("メモの編集中は削除できません。")
+            Exit Sub
+        End If
+        DeleteStick(i)
+    End Sub
+
+    Friend Sub DelNewStick(i As Integer)
+        DeleteStick(i)
+    End Sub
+
+    Private Sub DeleteStick(i As Integer)
+        ClearPicture(i)
+        xMemoForm(i).ShowInTaskbar = False
+        xMemoForm(i).Close()
+        ' The memos after i move down one place, and each form is shown again under its new index.
+        For k As Integer = i To xMemo.Max - 2
+            xMemoAtr(k) = xMemoAtr(k + 1)
+            xMemoForm(k) = xMemoForm(k + 1)
+            xMemoForm(k).Show(k)
+        Next
+        xMemo.Max -= 1
+        xMemoForm(xMemo.Max) = Nothing
+        Align(Me)
+        MemoSave()
+    End Sub
+
+    Friend Sub DuplicateStick(i As Integer)
+        Dim n As Integer = xMemo.Max
+        If n >= xMemoAtr.Count Then ExpandMemo(n + 20)
+        xMemoAtr(n) = xMemoAtr(i)
+        With xMemoAtr(n)
+            .fm3 = Nothing
+            .Edit = False
+            .ShowFlg = False
+            .Sort = 0
+            .Locate = xMemoForm(i).Location + New Size(GAPSPC, GAPSPC)
+            .HidePos = .Locate
+        End With
+        ' The copy loads its own image, so deleting either memo leaves the other one's intact.
+        InitImage(n)
+        If xMemoAtr(i).Zoom > 0 Then GetImage(n, xMemoAtr(i).ImgFile, xMemoAtr(i).Zoom)
+        xMemoForm(n) = New Form2
+        xMemoForm(n).Show(n)
+        xMemo.Max += 1
+        Align(Me)
+        MemoSave()
+    End Sub
+
+    Private Function CheckEdit() As Boolean
+        For k As Integer = 0 To xMemo.Max - 1
+            If xMemoAtr(k).Edit Then Return True
+        Next
+        Return False
+    End Function
+
+    Friend Sub MemoToFront()
+        For k As Integer = 0 To xMemo.Max - 1
+            If xMemoAtr(k).Adjust Then xMemoForm(k).BringToFront()
+        Next
+    End Sub
+
+    Friend Sub MemoToggleTopMost(i As Integer)
+        xMemoAtr(i).TopMost = Not xMemoAtr(i).TopMost
+        LabelDraw(i)
+    End Sub
+
+    Friend Sub ToggleTaskBar(i As Integer)
+        xMemoForm(i).ShowInTaskbar = Not xMemoForm(i).ShowInTaskbar
+        xMemoForm(i).タスクバーMI.Checked = xMemoForm(i).ShowInTaskbar
+    End Sub
+
+    Friend Sub DisplayCreateTime(i As Integer)
+        MessageBox.Show("作成日：" & xMemoAtr(i).CreateTime, "Memo " & (i + 1).ToString, MessageBoxButtons.OK, MessageBoxIcon.Information)
+    End Sub
+#End Region
+
+#Region "整列の設定"
+    Friend Sub ThisWidth(i As Integer)
+        If xMemoAtr(i).Adjust Then
+            xMemo.WdMinA = xMemoForm(i).Width
+        Else
+            xMemo.WdMinF = xMemoForm(i).Width
+        End If
+        ' The widths are saved for the current DPI, as MemoRead rescales them from it.
+        xMemo.Dpi = CInt(CurrentAutoScaleDimensions.Width)
+        xMemo.DpiWdA = xMemo.WdMinA
+        xMemo.DpiWdF = xMemo.WdMinF
+        For k As Integer = 0 To xMemo.Max - 1
+            LabelDraw(k)
+        Next
+        Align(Me)
+    End Sub
+
+    Friend Sub ThisHeight(i As Integer)
+        xMemo.StartY = xMemoForm(i).Top - Screen.GetWorkingArea(xMemoForm(i)).Y
+        Align(Me)
+    End Sub
+
+    Friend Sub UnderHere(i As Integer)
+        xMemo.EndY = xMemoForm(i).Bottom - Screen.GetWorkingArea(xMemoForm(i)).Y
+        Align(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Offset is the blank rows above the ink of the memo font, which LabelDraw hides above the
+    ''' label's top edge.
+    ''' </summary>
+    Private Sub AdjustOffset()
+        xMemo.Offset = CalcSmtMargin(xMemo.Font, "☐☑あ漢Ag").Y
+        MeasuringCheckbox()
+    End Sub
+
+    Private Sub MeasuringCheckbox()
+        xCheckboxSize = TextRenderer.MeasureText("☐", xMemo.Font)
+    End Sub
+
+    Private Sub MemoSelectFont()
+        xFont.Font = xMemo.Font
+        xFont.Color = xMemo.FontColor
+        xFont.OrgStyle = xMemo.OrgStyle
+        If SelectFontDialog(True) Then
+            xMemo.Font = xFont.Font
+            xMemo.FontColor = xFont.Color
+            xMemo.OrgStyle = xFont.OrgStyle
+            AdjustOffset()
+            For k As Integer = 0 To xMemo.Max - 1
+                LabelDraw(k)
+            Next
+            MemoSave()
+        End If
+    End Sub
+#End Region
+
+#Region "付箋の文字：チェック・リンク・コピー・日時"
+    ''' <summary>
+    ''' The lines of the memo text and the index of the one under p, a point on the label; the
+    ''' label draws one line per text line, each as high as the ☐ glyph.
+    ''' </summary>
+    Private Function LineAt(i As Integer, p As Point, ByRef n As Integer) As String()
+        Dim lines() As String = xMemoAtr(i).Text.Split(New String() {vbCrLf}, StringSplitOptions.None)
+        n = -1
+        If xCheckboxSize.Height > 0 AndAlso p.Y >= 0 Then n = p.Y \ xCheckboxSize.Height
+        If n >= lines.Length Then n = -1
+        Return lines
+    End Function
+
+    Friend Function MemoCheckbox(i As Integer, p As Point) As Boolean
+        Dim n As Integer
+        Dim lines() As String = LineAt(i, p, n)
+        If n < 0 OrElse lines(n) = "" Then Return False
+        ' Cycles ☐ → ☑ → ☒ → ☐, as TextCheckBox does in the notebook.
+        Dim c As Integer = "☐☑☒".IndexOf(lines(n)(0))
+        If c < 0 Then Return False
+        lines(n) = "☑☒☐"(c) & lines(n).Substring(1)
+        xMemoAtr(i).Text = String.Join(vbCrLf, lines)
+        LabelDraw(i)
+        MemoSave()
+        Return True
+    End Function
+
+    Friend Sub MemoCheckBoxClear(i As Integer)
+        xMemoAtr(i).Text = xMemoAtr(i).Text.Replace("☑", "☐")
+        LabelDraw(i)
+        MemoSave()
+    End Sub
+
+    Friend Function MemoClickURL(i As Integer, p As Point) As Boolean
+        Dim n As Integer
+        Dim lines() As String = LineAt(i, p, n)
+        If n < 0 Then Return False
+        Return ClickURL(lines(n))
+    End Function
+
+    ''' <summary>
+    ''' Opens the link in one line of text: a web address, a file:// path or a Box:// note.
+    ''' </summary>
+    Private Function ClickURL(s As String) As Boolean
+        Dim m As String = Regex.Match(s, "(http|https|ftp)://.+?(?=\s|$)").ToString
+        If m <> "" Then Return FileExecute(m)
+        m = Regex.Match(s.TrimEnd(), "(?<=file://).+(?=$)").ToString
+        If m <> "" Then Return FileExecute0(m)
+        m = Regex.Match(s.TrimEnd(), "(?<=Box://).+(?=$)").ToString
+        If m <> "" Then Return DTM_Display(m)
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' fmt copies the text as it is displayed, with the date and time tokens filled in.
+    ''' </summary>
+    Friend Sub CopyToClipbord(i As Integer, fmt As Boolean)
+        Dim s As String = xMemoAtr(i).Text
+        If fmt Then ExpandDT(s, False)
+        ClipText(s)
+    End Sub
+
+    Friend Sub CopyToClipbord(i As Integer, n As Integer, fmt As Boolean)
+        Dim s As String = xMemoAtr(i).Text
+        If fmt Then ExpandDT(s, False)
+        Dim lines() As String = s.Split(New String() {vbCrLf}, StringSplitOptions.None)
+        ClipText(String.Join(vbCrLf, lines, 0, Math.Min(n, lines.Length)))
+    End Sub
+
+    ''' <summary>
+    ''' Copies the line under p, or with toEnd every line from it up to a line __END__.
+    ''' </summary>
+    Friend Sub CopyToClipbord(i As Integer, p As Point, toEnd As Boolean)
+        Dim n As Integer
+        Dim lines() As String = LineAt(i, p, n)
+        If n < 0 Then Exit Sub
+        Dim k As Integer = n + 1
+        If toEnd Then
+            k = Array.IndexOf(lines, "__END__", n)
+            If k < 0 Then k = lines.Length
+        End If
+        ClipText(String.Join(vbCrLf, lines, n, k - n))
+    End Sub
+
+    Private Sub ClipText(s As String)
+        Try
+            If s = "" Then Clipboard.Clear() Else Clipboard.SetText(s)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A double-click on a label copies its text to the clipboard. Pop keeps the clipboard text on
+    ''' the first click, and Push puts it back on the double-click.
+    ''' </summary>
+    Friend Sub PopClipbord()
+        Try
+            xClipBord = If(Clipboard.ContainsText(), Clipboard.GetText(), Nothing)
+        Catch ex As Exception
+            xClipBord = Nothing
+        End Try
+    End Sub
+
+    Friend Sub PushClipbord()
+        If xClipBord IsNot Nothing Then ClipText(xClipBord)
+    End Sub
+
+    ''' <summary>
+    ''' Fills in $DATE$, $TIME$, $TIME±hhmm$ and $X-Day=…$ (lower case for the short form) and
+    ''' returns whether any was found. up1s is set when an X-Day is less than an hour away.
+    ''' </summary>
+    Private Function ExpandDT(ByRef S As String, ByRef up1s As Boolean) As Boolean
+        If Not S.Contains("$") Then Return False
+        Dim s0 As String = S
+        Dim nw As DateTime = DateTime.Now
+        S = S.Replace("$DATE$", nw.ToString("yyyy年M月d日(ddd)")).Replace("$date$", nw.ToString("M/d"))
+        S = S.Replace("$TIME$", nw.ToString("H時mm分")).Replace("$time$", nw.ToString("H:mm"))
+        S = Regex.Replace(S, xWtimeUp, Function(m) WorldTime(m).ToString("H時mm分"))
+        S = Regex.Replace(S, xWtimeLo, Function(m) WorldTime(m).ToString("H:mm"))
+        Dim near As Boolean = False
+        S = Regex.Replace(S, xXDayPat, Function(m) XDay(m, nw, near))
+        up1s = near
+        Return S <> s0
+    End Function
+
+    Private Function WorldTime(m As Match) As DateTime
+        Dim d As New TimeSpan(Integer.Parse(m.Groups(2).Value), Integer.Parse(m.Groups(3).Value), 0)
+        If m.Groups(1).Value = "-" Then d = d.Negate()
+        Return DateTime.UtcNow + d
+    End Function
+
+    Private Function XDay(m As Match, nw As DateTime, ByRef near As Boolean) As String
+        Dim t As DateTime
+        Dim v As String = m.Groups(1).Value.Trim
+        If Not DateTime.TryParseExact(v, {"yy/M/d", "yyyy/M/d", "yy/M/d H:mm", "yyyy/M/d H:mm"},
+                                      CultureInfo.InvariantCulture, DateTimeStyles.None, t) Then
+            Return m.Value
+        End If
+        If Not v.Contains(":") Then Return "あと" & (t - nw.Date).Days & "日"
+        Dim ts As TimeSpan = t - nw
+        If ts.Ticks > 0 AndAlso ts.TotalHours < 1 Then
+            near = True
+            Return "あと" & ts.Minutes & "分" & ts.Seconds & "秒"
+        End If
+        Return "あと" & ts.Days & "日" & ts.Hours & "時間" & ts.Minutes & "分"
+    End Function
+
+    ''' <summary>
+    ''' Runs from SetLabelText. A memo with tokens gets an UpdateTimer that redraws it at the next
+    ''' minute, or every second in the last hour before an X-Day.
+    ''' </summary>
+    Private Sub InitDT(ByRef S As String, i As Integer)
+        Dim f As Form2 = xMemoForm(i)
+        If Not ExpandDT(S, xMemoAtr(i).Up1s) Then
+            If f.UpdateTimer IsNot Nothing Then f.UpdateTimer.Stop()
+            Exit Sub
+        End If
+        If f.UpdateTimer Is Nothing Then f.UpdateTimer = New Timer
+        Dim nw As DateTime = DateTime.Now
+        If xMemoAtr(i).Up1s Then
+            f.UpdateTimer.Interval = 1000
+        Else
+            f.UpdateTimer.Interval = Math.Max(1, (60 - nw.Second) * 1000 - nw.Millisecond)
+        End If
+        f.UpdateTimer.Start()
+    End Sub
+
+    Friend Sub UpdateDT(i As Integer)
+        If Not xMemoAtr(i).Edit Then LabelDraw(i)
+    End Sub
+#End Region
+
+#Region "付箋の画像"
+    Private Sub InitImage(i As Integer)
+        xMemoAtr(i).ImgFlg = False
+        xMemoAtr(i).Zoom = 0
+        xMemoAtr(i).ImgFile = ""
+        xMemoAtr(i).Image = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Loads the file without locking it. A file that is missing or no image keeps its path and
+    ''' zoom, so the record is saved as it was read.
+    ''' </summary>
+    Private Sub GetImage(i As Integer, file As String, zoom As Single)
+        xMemoAtr(i).ImgFile = file
+        xMemoAtr(i).Zoom = zoom
+        Try
+            Using fs As New FileStream(file, FileMode.Open, FileAccess.Read)
+                Using im As Image = Image.FromStream(fs)
+                    xMemoAtr(i).Image = New Bitmap(im)
+                End Using
+            End Using
+            xMemoAtr(i).ImgFlg = True
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Friend Sub SetPicture(i As Integer, file As String)
+        ClearPicture(i)
+        InitImage(i)
+        GetImage(i, file, 100)
+        If xMemoAtr(i).ImgFlg Then
+            ' A picture wider than half the working area starts zoomed down to that width.
+            Dim w As Integer = Screen.GetWorkingArea(xMemoForm(i)).Width \ 2
+            If xMemoAtr(i).Image.Width > w Then xMemoAtr(i).Zoom = 100.0F * w / xMemoAtr(i).Image.Width
+        Else
+            InitImage(i)
+        End If
+        LabelDraw(i)
+        Align(Me)
+        MemoSave()
+    End Sub
+
+    ''' <summary>
+    ''' One wheel notch (120) changes the zoom by 5 points, between 5 and 100 percent. An aligned
+    ''' memo keeps its right edge.
+    ''' </summary>
+    Friend Sub ZoomImage(i As Integer, delta As Integer)
+        xWheelBusy = True
+        Dim r As Integer = xMemoForm(i).Right
+        xMemoAtr(i).Zoom = Math.Max(5.0F, Math.Min(100.0F, xMemoAtr(i).Zoom + delta / 24.0F))
+        LabelDraw(i)
+        If xMemoAtr(i).Adjust Then
+            xMemoAtr(i).Locate.X = r - xMemoForm(i).Width
+            xMemoForm(i).Location = xMemoAtr(i).Locate
+        End If
+        xWheelBusy = False
+    End Sub
+
+    ''' <summary>
+    ''' Releases the picture; the label's image is a scaled copy unless it is the picture itself.
+    ''' </summary>
+    Private Sub ClearPicture(i As Integer)
+        Dim li As Image = xMemoForm(i).Label.Image
+        xMemoForm(i).Label.Image = Nothing
+        If li IsNot Nothing AndAlso li IsNot xMemoAtr(i).Image Then li.Dispose()
+        If xMemoAtr(i).Image IsNot Nothing Then xMemoAtr(i).Image.Dispose()
+        xMemoAtr(i).Image = Nothing
+    End Sub
+
+    Friend Sub DelPicture(i As Integer)
+        ClearPicture(i)
+        InitImage(i)
+        LabelDraw(i)
+        Align(Me)
+        MemoSave()
+    End Sub
+#End Region
+
+End Class
+End Namespace

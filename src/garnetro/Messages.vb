@@ -1,0 +1,36 @@
+Namespace garnetro
+''' <summary>
+''' The version text of the tray menu's version item; Form起動 shows it.
+''' </summary>
+Friend Class VersionInfo
+    Friend バージョン As String
+    Friend Name As String()
+
+    Friend Sub Form起動()
+        MessageBox.Show(バージョン, "バー" & Name(0) & "情報")
+    End Sub
+End Class
+
+''' <summary>
+''' One Wake-on-LAN send; AfterSend reports the packet once it has gone out.
+''' </summary>
+Friend Class WakeTarget
+    Friend Broadcast As String
+    Friend Mac As Byte()
+
+    Friend Sub AfterSend()
+        MessageBox.Show("IP=" & Broadcast & vbLf & "MP=FFFFFFFFFFFF " & BitConverter.ToString(Mac).Replace("-", "") & "x16", "Wake On Lan", MessageBoxButtons.OK, MessageBoxIcon.Information)
+    End Sub
+End Class
+
+''' <summary>
+''' The short help text; bk shows it.
+''' </summary>
+Friend Class z
+    Friend bj As String
+
+    Friend Sub bk()
+        MessageBox.Show(bj.Replace(vbCr, ""), "❓簡易HELP", MessageBoxButtons.OK)
+    End Sub
+End Class
+End Namespace
