@@ -259,7 +259,7 @@ Partial Public Class DTM
             If xBox(i).Crypt AndAlso xBox(i).Key = "" Then
                 '鍵付boxでkeyが空（初回）ならkey入力
                 Using password As New Form4()
-                    password.Label1.Text = "暗号鍵を入力してください" & vbLf & vbLf & "よく確認してからOKボタンを押してください！"
+                    password.Label.Text = "暗号鍵を入力してください" & vbLf & vbLf & "よく確認してからOKボタンを押してください！"
                     xBox(i).Key = password.ShowDialog()
                 End Using
                 ' An empty key cancels. The key stays empty, so the next click asks again.
@@ -270,8 +270,8 @@ Partial Public Class DTM
                     Dim newKey As String
                     Using newPassword As New Form4()
                         newPassword.Text = "New Password"
-                        newPassword.Btn_Change.Enabled = False
-                        newPassword.Label1.Text = "新しい暗号鍵を入力してください" & vbLf & vbLf &
+                        newPassword.Bt_Change.Enabled = False
+                        newPassword.Label.Text = "新しい暗号鍵を入力してください" & vbLf & vbLf &
                                                    "念のためデータフォルダをバックアップしてから実行願います。" & vbLf &
                                                    "処理が完了するまで操作せずにお待ちください。"
                         newKey = newPassword.ShowDialog()

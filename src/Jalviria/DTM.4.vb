@@ -322,8 +322,8 @@ Partial Public Class DTM
     ''' <returns>暗号鍵</returns>
     Private Function InputCryptKey() As String
         Using f4 As New Form4
-            f4.Label1.Text = "暗号鍵を入力してください。"
-            f4.Btn_Change.Enabled = False
+            f4.Label.Text = "暗号鍵を入力してください。"
+            f4.Bt_Change.Enabled = False
             Return f4.ShowDialog()
         End Using
     End Function

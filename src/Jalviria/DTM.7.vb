@@ -224,12 +224,12 @@ Partial Public Class DTM
     End Sub
 
     Private Sub 水平線の追加_Click(sender As Object, e As EventArgs) Handles 水平線追加MI.Click
-        AddLine(True)
+        AddLine(True, Color.DeepPink)
     End Sub
     Private Sub 垂直線の追加_Click(sender As Object, e As EventArgs) Handles 垂直線追加MI.Click
-        AddLine(False)
+        AddLine(False, Color.DeepPink)
     End Sub
-    Private Sub AddLine(ByVal HR As Boolean)
+    Friend Sub AddLine(ByVal HR As Boolean, ByVal col As Color)
         Dim c As Integer = 0
         Dim max As Integer = Memo.xLine.Count
         Do While Memo.xLine(c).Used
@@ -239,9 +239,13 @@ Partial Public Class DTM
         If c >= max Then ReDim Preserve Memo.xLine(max)
         Memo.xLine(c).Form = New FormL
         Memo.xLine(c).Used = True
+        Memo.xLine(c).Form.PicBox.BackColor = col
         Memo.xLine(c).Form.Show(c, HR)
     End Sub
     Private Sub 線の非表示_Click(sender As Object, e As EventArgs) Handles 線の非表示MI.Click
+        線の非表示()
+    End Sub
+    Friend Sub 線の非表示()
         For c As Integer = 0 To Memo.xLine.Count - 1
             If Memo.xLine(c).Used Then Memo.xLine(c).Form.Visible = 線の非表示MI.Checked
         Next

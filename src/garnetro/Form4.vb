@@ -1,4 +1,8 @@
+#If JALVIRIA Then
+Namespace Jalviria
+#Else
 Namespace garnetro
+#End If
 Friend Class Form4
     Dim pwStr As String
     ' 自身を呼び出し元のモーダルダイアログとして表示

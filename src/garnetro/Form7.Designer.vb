@@ -1,4 +1,8 @@
+#If JALVIRIA Then
+Namespace Jalviria
+#Else
 Namespace garnetro
+#End If
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Form7
     Inherits System.Windows.Forms.Form

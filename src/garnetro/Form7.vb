@@ -1,6 +1,10 @@
 Option Strict On
 
+#If JALVIRIA Then
+Namespace Jalviria
+#Else
 Namespace garnetro
+#End If
 Friend Class Form7
     Private xFI As System.IO.FileInfo
     Private xDT1 As DateTime

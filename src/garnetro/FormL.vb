@@ -1,6 +1,10 @@
 Option Strict On
 
+#If JALVIRIA Then
+Namespace Jalviria
+#Else
 Namespace garnetro
+#End If
 Friend Class FormL
     Protected Overrides ReadOnly Property CreateParams As CreateParams
         Get
