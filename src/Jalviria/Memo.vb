@@ -29,7 +29,7 @@ Partial Friend Module Memo
     Friend xAdjustHiDef As Boolean
     Private xClipBord As String
 
-    Private Declare Auto Function ExtractIconEx Lib "shell32.dll" (ByVal lpszFile As String, ByVal nIconIndex As Integer, ByVal phiconLarge As IntPtr, ByVal phiconSmall() As IntPtr, ByVal nIcons As UInteger) As UInteger
+    Private Declare Auto Function ExtractIconS Lib "shell32.dll" Alias "ExtractIconEx" (ByVal lpszFile As String, ByVal nIconIndex As Integer, ByVal phiconLarge As IntPtr, ByVal phiconSmall() As IntPtr, ByVal nIcons As UInteger) As UInteger
     Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
 #Region "起動・読込み・保存"
@@ -418,37 +418,6 @@ Partial Friend Module Memo
         Next
     End Sub
 
-    Friend Sub MeasuringCheckbox()
-        xCheckboxSize = TextRenderer.MeasureText("☐", xMemo.Font)
-    End Sub
-
-    Friend Sub ThisWidth(i As Integer)
-        If xMemoAtr(i).Adjust Then
-            xMemo.WdMinA = xMemoForm(i).Width
-        Else
-            xMemo.WdMinF = xMemoForm(i).Width
-        End If
-        xMemo.Dpi = CInt(DTM.CurrentAutoScaleDimensions.Width)
-        xMemo.DpiWdA = xMemo.WdMinA
-        xMemo.DpiWdF = xMemo.WdMinF
-        For k As Integer = 0 To xMemo.Max - 1
-            LabelDraw(k)
-        Next
-        Align0(xMemoForm(i), False)
-        Save()
-    End Sub
-
-    Friend Sub ThisHeight(i As Integer)
-        xMemo.StartY = xMemoForm(i).Top - Screen.GetWorkingArea(xMemoForm(i)).Y
-        Align0(xMemoForm(i), False)
-        Save()
-    End Sub
-
-    Friend Sub UnderHere(i As Integer)
-        xMemo.EndY = xMemoForm(i).Bottom - Screen.GetWorkingArea(xMemoForm(i)).Y
-        Align0(xMemoForm(i), False)
-        Save()
-    End Sub
 #End Region
 
 #Region "付箋の窓"

@@ -47,35 +47,6 @@ Partial Public Class DTM
         LabelDraw(i)
     End Sub
 
-    Friend Sub DelStick(i As Integer)
-        ' Form3 keeps its memo index, so no memo is removed while one is being edited.
-        If CheckEdit() Then
-            MsgBox("メモの編集中は削除できません。")
-            Exit Sub
-        End If
-        DeleteStick(i)
-    End Sub
-
-    Friend Sub DelNewStick(i As Integer)
-        DeleteStick(i)
-    End Sub
-
-    Private Sub DeleteStick(i As Integer)
-        ClearPicture(i)
-        xMemoForm(i).ShowInTaskbar = False
-        xMemoForm(i).Close()
-        ' The memos after i move down one place, and each form is shown again under its new index.
-        For k As Integer = i To xMemo.Max - 2
-            xMemoAtr(k) = xMemoAtr(k + 1)
-            xMemoForm(k) = xMemoForm(k + 1)
-            xMemoForm(k).Show(k)
-        Next
-        xMemo.Max -= 1
-        xMemoForm(xMemo.Max) = Nothing
-        Align(Me)
-        MemoSave()
-    End Sub
-
     Friend Sub DuplicateStick(i As Integer)
         Dim n As Integer = xMemo.Max
         If n >= xMemoAtr.Count Then ExpandMemo(n + 20)
@@ -94,16 +65,8 @@ Partial Public Class DTM
         xMemoForm(n) = New Form2
         xMemoForm(n).Show(n)
         xMemo.Max += 1
-        Align(Me)
-        MemoSave()
+        AlignAndSave()
     End Sub
-
-    Private Function CheckEdit() As Boolean
-        For k As Integer = 0 To xMemo.Max - 1
-            If xMemoAtr(k).Edit Then Return True
-        Next
-        Return False
-    End Function
 
     Friend Sub MemoToFront()
         For k As Integer = 0 To xMemo.Max - 1
@@ -127,32 +90,6 @@ Partial Public Class DTM
 #End Region
 
 #Region "整列の設定"
-    Friend Sub ThisWidth(i As Integer)
-        If xMemoAtr(i).Adjust Then
-            xMemo.WdMinA = xMemoForm(i).Width
-        Else
-            xMemo.WdMinF = xMemoForm(i).Width
-        End If
-        ' The widths are saved for the current DPI, as MemoRead rescales them from it.
-        xMemo.Dpi = CInt(CurrentAutoScaleDimensions.Width)
-        xMemo.DpiWdA = xMemo.WdMinA
-        xMemo.DpiWdF = xMemo.WdMinF
-        For k As Integer = 0 To xMemo.Max - 1
-            LabelDraw(k)
-        Next
-        Align(Me)
-    End Sub
-
-    Friend Sub ThisHeight(i As Integer)
-        xMemo.StartY = xMemoForm(i).Top - Screen.GetWorkingArea(xMemoForm(i)).Y
-        Align(Me)
-    End Sub
-
-    Friend Sub UnderHere(i As Integer)
-        xMemo.EndY = xMemoForm(i).Bottom - Screen.GetWorkingArea(xMemoForm(i)).Y
-        Align(Me)
-    End Sub
-
     ''' <summary>
     ''' Offset is the blank rows above the ink of the memo font, which LabelDraw hides above the
     ''' label's top edge.
@@ -160,10 +97,6 @@ Partial Public Class DTM
     Private Sub AdjustOffset()
         xMemo.Offset = CalcSmtMargin(xMemo.Font, "☐☑あ漢Ag").Y
         MeasuringCheckbox()
-    End Sub
-
-    Private Sub MeasuringCheckbox()
-        xCheckboxSize = TextRenderer.MeasureText("☐", xMemo.Font)
     End Sub
 
     Private Sub MemoSelectFont()
@@ -184,38 +117,6 @@ Partial Public Class DTM
 #End Region
 
 #Region "付箋の文字：チェック・リンク・コピー・日時"
-    ''' <summary>
-    ''' The lines of the memo text and the index of the one under p, a point on the label; the
-    ''' label draws one line per text line, each as high as the ☐ glyph.
-    ''' </summary>
-    Private Function LineAt(i As Integer, p As Point, ByRef n As Integer) As String()
-        Dim lines() As String = xMemoAtr(i).Text.Split(New String() {vbCrLf}, StringSplitOptions.None)
-        n = -1
-        If xCheckboxSize.Height > 0 AndAlso p.Y >= 0 Then n = p.Y \ xCheckboxSize.Height
-        If n >= lines.Length Then n = -1
-        Return lines
-    End Function
-
-    Friend Function MemoCheckbox(i As Integer, p As Point) As Boolean
-        Dim n As Integer
-        Dim lines() As String = LineAt(i, p, n)
-        If n < 0 OrElse lines(n) = "" Then Return False
-        ' Cycles ☐ → ☑ → ☒ → ☐, as TextCheckBox does in the notebook.
-        Dim c As Integer = "☐☑☒".IndexOf(lines(n)(0))
-        If c < 0 Then Return False
-        lines(n) = "☑☒☐"(c) & lines(n).Substring(1)
-        xMemoAtr(i).Text = String.Join(vbCrLf, lines)
-        LabelDraw(i)
-        MemoSave()
-        Return True
-    End Function
-
-    Friend Sub MemoCheckBoxClear(i As Integer)
-        xMemoAtr(i).Text = xMemoAtr(i).Text.Replace("☑", "☐")
-        LabelDraw(i)
-        MemoSave()
-    End Sub
-
     Friend Function MemoClickURL(i As Integer, p As Point) As Boolean
         Dim n As Integer
         Dim lines() As String = LineAt(i, p, n)
@@ -265,29 +166,6 @@ Partial Public Class DTM
             If k < 0 Then k = lines.Length
         End If
         ClipText(String.Join(vbCrLf, lines, n, k - n))
-    End Sub
-
-    Private Sub ClipText(s As String)
-        Try
-            If s = "" Then Clipboard.Clear() Else Clipboard.SetText(s)
-        Catch ex As Exception
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' A double-click on a label copies its text to the clipboard. Pop keeps the clipboard text on
-    ''' the first click, and Push puts it back on the double-click.
-    ''' </summary>
-    Friend Sub PopClipbord()
-        Try
-            xClipBord = If(Clipboard.ContainsText(), Clipboard.GetText(), Nothing)
-        Catch ex As Exception
-            xClipBord = Nothing
-        End Try
-    End Sub
-
-    Friend Sub PushClipbord()
-        If xClipBord IsNot Nothing Then ClipText(xClipBord)
     End Sub
 
     ''' <summary>
@@ -356,81 +234,6 @@ Partial Public Class DTM
 #End Region
 
 #Region "付箋の画像"
-    Private Sub InitImage(i As Integer)
-        xMemoAtr(i).ImgFlg = False
-        xMemoAtr(i).Zoom = 0
-        xMemoAtr(i).ImgFile = ""
-        xMemoAtr(i).Image = Nothing
-    End Sub
-
-    ''' <summary>
-    ''' Loads the file without locking it. A file that is missing or no image keeps its path and
-    ''' zoom, so the record is saved as it was read.
-    ''' </summary>
-    Private Sub GetImage(i As Integer, file As String, zoom As Single)
-        xMemoAtr(i).ImgFile = file
-        xMemoAtr(i).Zoom = zoom
-        Try
-            Using fs As New FileStream(file, FileMode.Open, FileAccess.Read)
-                Using im As Image = Image.FromStream(fs)
-                    xMemoAtr(i).Image = New Bitmap(im)
-                End Using
-            End Using
-            xMemoAtr(i).ImgFlg = True
-        Catch ex As Exception
-        End Try
-    End Sub
-
-    Friend Sub SetPicture(i As Integer, file As String)
-        ClearPicture(i)
-        InitImage(i)
-        GetImage(i, file, 100)
-        If xMemoAtr(i).ImgFlg Then
-            ' A picture wider than half the working area starts zoomed down to that width.
-            Dim w As Integer = Screen.GetWorkingArea(xMemoForm(i)).Width \ 2
-            If xMemoAtr(i).Image.Width > w Then xMemoAtr(i).Zoom = 100.0F * w / xMemoAtr(i).Image.Width
-        Else
-            InitImage(i)
-        End If
-        LabelDraw(i)
-        Align(Me)
-        MemoSave()
-    End Sub
-
-    ''' <summary>
-    ''' One wheel notch (120) changes the zoom by 5 points, between 5 and 100 percent. An aligned
-    ''' memo keeps its right edge.
-    ''' </summary>
-    Friend Sub ZoomImage(i As Integer, delta As Integer)
-        xWheelBusy = True
-        Dim r As Integer = xMemoForm(i).Right
-        xMemoAtr(i).Zoom = Math.Max(5.0F, Math.Min(100.0F, xMemoAtr(i).Zoom + delta / 24.0F))
-        LabelDraw(i)
-        If xMemoAtr(i).Adjust Then
-            xMemoAtr(i).Locate.X = r - xMemoForm(i).Width
-            xMemoForm(i).Location = xMemoAtr(i).Locate
-        End If
-        xWheelBusy = False
-    End Sub
-
-    ''' <summary>
-    ''' Releases the picture; the label's image is a scaled copy unless it is the picture itself.
-    ''' </summary>
-    Private Sub ClearPicture(i As Integer)
-        Dim li As Image = xMemoForm(i).Label.Image
-        xMemoForm(i).Label.Image = Nothing
-        If li IsNot Nothing AndAlso li IsNot xMemoAtr(i).Image Then li.Dispose()
-        If xMemoAtr(i).Image IsNot Nothing Then xMemoAtr(i).Image.Dispose()
-        xMemoAtr(i).Image = Nothing
-    End Sub
-
-    Friend Sub DelPicture(i As Integer)
-        ClearPicture(i)
-        InitImage(i)
-        LabelDraw(i)
-        Align(Me)
-        MemoSave()
-    End Sub
 #End Region
 
 End Class

@@ -17,36 +17,6 @@ Partial Public Class DTM
     End Enum
 
 #Region "アイコン"
-    ''' <summary>
-    ''' Icon idx of shell32.dll (a negative idx is a resource ID). Returns the number of icons
-    ''' taken; where none can be had, img is a blank placeholder and the result is 0.
-    ''' </summary>
-    Private Function SetIcon(ByRef img As Image, idx As Integer) As Integer
-        Return ExtractIcon(img, "shell32.dll", idx)
-    End Function
-
-    ''' <summary>
-    ''' The first icon of a file: below 0 if the file is missing, 0 if it has no icon.
-    ''' </summary>
-    Private Function SetIcon(ByRef img As Image, file As String) As Integer
-        If Not IO.File.Exists(file) Then Return -1
-        Return ExtractIcon(img, file, 0)
-    End Function
-
-    Private Function ExtractIcon(ByRef img As Image, file As String, idx As Integer) As Integer
-        Dim h(0) As IntPtr
-        Try
-            If ExtractIconS(file, idx, IntPtr.Zero, h, 1) = 1 AndAlso h(0) <> IntPtr.Zero Then
-                img = Icon.FromHandle(h(0)).ToBitmap()
-                DestroyIcon(h(0))
-                Return 1
-            End If
-        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
-        End Try
-        img = New Bitmap(16, 16)
-        Return 0
-    End Function
-
     Friend Sub SetMenuIcon(i As Integer)
         With xMemoForm(i)
             .新規MI.Image = xIcon.新規
@@ -83,29 +53,6 @@ Partial Public Class DTM
             xBGColor(i) = &HFFFFFF
         Next
     End Sub
-
-    ''' <summary>
-    ''' The text colour on background c: the memo font colour, or white on a dark colour.
-    ''' </summary>
-    Friend Function PenColor(c As Color) As Color
-        If c.R * 0.299 + c.G * 0.587 + c.B * 0.114 < 160 Then Return Color.White
-        Return xMemo.FontColor
-    End Function
-
-    ''' <summary>
-    ''' h in degrees (any value, wrapped), s and v from 0 to 255 (clamped).
-    ''' </summary>
-    Friend Function HSVtoRGB(h As Single, s As Single, v As Single) As Color
-        h = ((h Mod 360) + 360) Mod 360
-        s = Math.Max(0, Math.Min(255, s)) / 255
-        v = Math.Max(0, Math.Min(255, v))
-        Dim f As Func(Of Integer, Integer) =
-            Function(n)
-                Dim k As Single = (n + h / 60) Mod 6
-                Return CInt(v - v * s * Math.Max(0, Math.Min(Math.Min(k, 4 - k), 1)))
-            End Function
-        Return Color.FromArgb(f(5), f(3), f(1))
-    End Function
 
     Friend Function RGBtoHSV(c As Color) As ColorHSV
         Dim mx As Integer = Math.Max(c.R, Math.Max(c.G, c.B))
@@ -164,30 +111,6 @@ Partial Public Class DTM
             Return SystemInformation.VirtualScreen
         End Get
     End Property
-
-    Private Function FileExecute(file As String) As Boolean
-        Return FileExecute(file, "")
-    End Function
-
-    Private Function FileExecute(file As String, args As String) As Boolean
-        Try
-            Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = True})
-            Return True
-        Catch ex As Exception
-            MsgBox("実行できませんでした。" & vbLf & file)
-            Return False
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' A command line: a program up to ".exe " runs with the rest as its arguments; anything else
-    ''' (a document, folder or address) is opened as it is.
-    ''' </summary>
-    Private Function FileExecute0(cmd As String) As Boolean
-        Dim j As Integer = cmd.IndexOf(".exe ", StringComparison.OrdinalIgnoreCase)
-        If j < 0 Then Return FileExecute(cmd)
-        Return FileExecute(cmd.Substring(0, j + 4), cmd.Substring(j + 5))
-    End Function
 #End Region
 
 End Class
