@@ -226,4 +226,15 @@ Public Class MemoTests
         Assert.Equal(Color.White, Dtm.PenColor(Dtm.xColor.Olive))
         Assert.Equal(Dtm.xMemo.FontColor, Dtm.PenColor(Dtm.xColor.Yellow))
     End Sub
+    <Fact>
+    Public Sub HeadingDialogGivesALevelFromOneToSix()
+        Using f As New Form9h
+            f.Show()
+            Assert.Equal(6D, f.Num1.Maximum)
+            Assert.False(f.Num2.Visible)
+            f.Num1.Value = 3
+            f.Bt_OK.PerformClick()
+        End Using
+        Assert.Equal(3, Dtm.xInt1)
+    End Sub
 End Class
