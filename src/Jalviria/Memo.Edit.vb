@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Text.RegularExpressions
 
 Namespace Jalviria
@@ -53,26 +52,6 @@ Partial Friend Module Memo
         f.CheckList.SetItemChecked(2, xMemoAtr(i).TopMost)
         f.Show(i)
         LabelDraw(i)
-    End Sub
-
-    Friend Sub DuplicateStick(i As Integer)
-        Dim n As Integer = xMemo.Max
-        If n >= xMemoAtr.Count Then ExpandMemo(n + 20)
-        xMemoAtr(n) = xMemoAtr(i)
-        With xMemoAtr(n)
-            .fm3 = Nothing
-            .Edit = False
-            .ShowFlg = False
-            .Locate = xMemoForm(i).Location + New Size(8, 8)
-            .HidePos = .Locate
-        End With
-        ' The copy loads its own image, so deleting either memo leaves the other one's intact.
-        InitImage(n)
-        If xMemoAtr(i).Zoom > 0 Then GetImage(n, xMemoAtr(i).ImgFile, xMemoAtr(i).Zoom)
-        xMemoForm(n) = New Form2
-        xMemoForm(n).Show(n)
-        xMemo.Max += 1
-        AlignAndSave()
     End Sub
 
     Friend Sub DisplayCreateTime(i As Integer)
@@ -147,10 +126,6 @@ Partial Friend Module Memo
     End Sub
 
 #End Region
-
-#Region "付箋の画像"
-#End Region
-
 
 End Module
 

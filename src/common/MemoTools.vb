@@ -218,6 +218,29 @@ Partial Public Class DTM
         AlignAndSave()
     End Sub
 
+    Friend Sub DuplicateStick(i As Integer)
+        Dim n As Integer = xMemo.Max
+        If n >= xMemoAtr.Count Then ExpandMemo(n + 20)
+        xMemoAtr(n) = xMemoAtr(i)
+        With xMemoAtr(n)
+            .fm3 = Nothing
+            .Edit = False
+            .ShowFlg = False
+#If Not JALVIRIA Then
+            .Sort = 0
+#End If
+            .Locate = xMemoForm(i).Location + New Size(GAPSPC, GAPSPC)
+            .HidePos = .Locate
+        End With
+        ' The copy loads its own image, so deleting either memo leaves the other one's intact.
+        InitImage(n)
+        If xMemoAtr(i).Zoom > 0 Then GetImage(n, xMemoAtr(i).ImgFile, xMemoAtr(i).Zoom)
+        xMemoForm(n) = New Form2
+        xMemoForm(n).Show(n)
+        xMemo.Max += 1
+        AlignAndSave()
+    End Sub
+
     Friend Sub SetPicture(i As Integer, file As String)
         ClearPicture(i)
         InitImage(i)
