@@ -237,4 +237,26 @@ Public Class MemoTests
         End Using
         Assert.Equal(3, Dtm.xInt1)
     End Sub
+    ''' <summary>
+    ''' The window manager minimises and restores a window in its own time.
+    ''' </summary>
+    Private Function Settled(f As Form, state As FormWindowState) As FormWindowState
+        Dim until As DateTime = DateTime.Now.AddSeconds(5)
+        Do While f.WindowState <> state AndAlso DateTime.Now < until
+            Application.DoEvents()
+        Loop
+        Return f.WindowState
+    End Function
+
+    <Fact>
+    Public Sub ShowDesktopMinimisesThenRestoresTheWindows()
+        Using f As New Form
+            f.Show()
+            Dim toggle As MethodInfo = GetType(DTM).GetMethod("デスクトップ表示_Click", BindingFlags.Instance Or BindingFlags.NonPublic)
+            toggle.Invoke(Dtm, {Nothing, EventArgs.Empty})
+            Assert.Equal(FormWindowState.Minimized, Settled(f, FormWindowState.Minimized))
+            toggle.Invoke(Dtm, {Nothing, EventArgs.Empty})
+            Assert.Equal(FormWindowState.Normal, Settled(f, FormWindowState.Normal))
+        End Using
+    End Sub
 End Class
