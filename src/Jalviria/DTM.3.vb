@@ -594,8 +594,12 @@ Partial Public Class DTM
                 BOX(y).BackColor = org
                 BOX(y).Focus()   'BOX x のままでも問題無さそう
 
-                ' The selected box and the current target follow the box that moved.
-                If xBoxNum = x Then xBoxNum = y
+                ' The selected box and the current target follow the swap.
+                If xBoxNum = x Then
+                    xBoxNum = y
+                ElseIf xBoxNum = y Then
+                    xBoxNum = x
+                End If
                 If xBoxNum >= 0 Then xBox(xBoxNum).SetFont = False
                 If xTarget.i = x Then
                     xTarget.i = y

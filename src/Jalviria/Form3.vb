@@ -67,10 +67,10 @@ Friend Class Form3
         s = s.Replace(vbNewLine, vbLf)
         s = s.Replace(vbCr, vbLf)
         If CheckList.GetItemChecked(3) Then
-            s = System.Text.RegularExpressions.Regex.Replace(s, "^" & vbLf, "")
-            ' Collapses a line holding only spaces, full-width spaces or tabs. For example, "a" LF
-            ' " " LF "b" becomes "a" LF "b".
-            s = System.Text.RegularExpressions.Regex.Replace(s, vbLf & "[ 　\t]*" & vbLf, vbLf)
+            s = System.Text.RegularExpressions.Regex.Replace(s, "^([ 　\t]*" & vbLf & ")+", "")
+            ' Collapses the lines in a row that are empty or hold only spaces, full-width spaces or
+            ' tabs. For example, "a" LF " " LF LF "b" becomes "a" LF "b".
+            s = System.Text.RegularExpressions.Regex.Replace(s, vbLf & "([ 　\t]*" & vbLf & ")+", vbLf)
         End If
         xMemoAtr(i).Text = s.Replace(vbLf, vbNewLine)
         xMemoAtr(i).Color = TextBox.BackColor

@@ -158,7 +158,7 @@ Partial Friend Module Memo
                     nx = xMemo.MarginB
                 End If
                 tmpW = rightX - xMemo.WdMinA * nx - WN '下部マージン横位置閾値
-                W = (leftX + (rightX - leftX)) * 2 / 3
+                W = leftX + (rightX - leftX) * 2 / 3
                 If (xMemo.MarginT = 0 AndAlso xMemo.MarginB = 0) OrElse (tmpW < W) Then
                     tmpW = W
                 End If

@@ -353,8 +353,8 @@ Partial Public Class DTM
         ' Example: the base, 1 and 2 exist → MemoCnt = 3 → items 0, 1, 2 and "3 *new". With no
         ' base file only "0 *new" is offered.
         Dim MemoCnt As Integer = 0
-        If IO.File.Exists(xMyPath & "\garnetro") Then MemoCnt = 1
-        Do While MemoCnt <> 0 AndAlso IO.File.Exists(xMyPath & "\garnetro" & MemoCnt.ToString)
+        If IO.File.Exists(xMemo.DirPath & "\garnetro") Then MemoCnt = 1
+        Do While MemoCnt <> 0 AndAlso IO.File.Exists(xMemo.DirPath & "\garnetro" & MemoCnt.ToString)
             MemoCnt += 1
         Loop
         ' One extra slot holds the "*new" entry.

@@ -307,6 +307,7 @@ Partial Public Class DTM
         For i As Integer = 0 To xMemo.Max - 1
             ' Pictures are cleared before each memo form is closed.
             If xMemoAtr(i).ImgFlg Then ClearPicture(i)
+            xMemoForm(i).ShowInTaskbar = False
             xMemoForm(i).Close() ' 閉じる
         Next
         MemoSet_ReadDisp() ' 必要な物に書き換えて
@@ -322,6 +323,7 @@ Partial Public Class DTM
         ToggleMemoButton() ' ボタンロック
         For n As Integer = 0 To xMemo.Max - 1
             If xMemoAtr(n).ImgFlg Then ClearPicture(n)
+            xMemoForm(n).ShowInTaskbar = False
             xMemoForm(n).Close() ' 閉じる
         Next
         MemoSet_ReadDisp() ' 必要な物に書き換えて
@@ -429,6 +431,7 @@ Partial Public Class DTM
         Dim A As Integer = TB_Transparent_1st()
         TB_Transparent_Set(A, 1000)
         For n As Integer = 0 To xMemo.Max - 1
+            xMemoForm(n).ShowInTaskbar = False
             xMemoForm(n).Close()
             ' Each memo form is created anew and put back at its stored location.
             xMemoForm(n) = New Form2

@@ -322,10 +322,10 @@ Partial Public Class DTM
             Case "☒"
                 remStr = "☐"
             Case Else
-                ' Walks back one character at a time until a mark or the start of the text is
+                ' Walks back one character at a time until a mark or the start of the line is
                 ' found.
-                If pos > 0 Then
-                    TextCheckBox(tBox, pos - 1)
+                If pos > 0 AndAlso tBox.Text(pos - 1) <> vbLf Then
+                    Return TextCheckBox(tBox, pos - 1)
                 End If
                 Return False
         End Select

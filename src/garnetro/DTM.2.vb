@@ -638,7 +638,8 @@ Partial Public Class DTM
 
         ' The record uses the same layout as MemoSave, and appending it works because MemoRead
         ' counts records instead of trusting the stored count.
-        Dim v As String = xMemoAtr(i).Locate.X & "," & xMemoAtr(i).Locate.Y & "," & MemoSave1(i)
+        Dim wd As Integer = If(Not xMemoAtr(i).Adjust, 0, If(xMemoAtr(i).ImgFlg, xMemo.WdMinA, xMemoForm(i).Width))
+        Dim v As String = xMemoAtr(i).Locate.X + wd & "," & xMemoAtr(i).Locate.Y & "," & MemoSave1(i)
         Try
             Using sw As New StreamWriter(NewFullPath, True)
                 sw.Write(v)

@@ -186,9 +186,7 @@ Partial Public Class DTM
                     nx = xMemo.MarginB
                 End If
                 tmpW = rightX - xMemo.WdMinA * nx - WN '下部マージン横位置閾値
-                ' This is two thirds of the rightX coordinate itself, not of the distance from
-                ' leftX.
-                W = (leftX + (rightX - leftX)) * 2 / 3
+                W = leftX + (rightX - leftX) * 2 / 3
                 If (xMemo.MarginT = 0 AndAlso xMemo.MarginB = 0) OrElse (tmpW < W) Then
                     tmpW = W
                 End If

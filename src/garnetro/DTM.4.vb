@@ -36,7 +36,7 @@ Partial Public Class DTM
         MakeBoxButton()
 
         Me.BOX(0).Select()
-        NumTAB.Minimum = 2.5D
+        NumTAB.Minimum = 2D
         NumTAB.Maximum = 32
         Dim z As Size
         z = Me.ロックMI.Size

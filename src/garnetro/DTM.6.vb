@@ -226,7 +226,11 @@ Partial Public Class DTM
 
         ' The selected box and the target's box index follow the swap so they still refer to the
         ' same folders.
-        If xBoxNum = x Then xBoxNum = y
+        If xBoxNum = x Then
+            xBoxNum = y
+        ElseIf xBoxNum = y Then
+            xBoxNum = x
+        End If
         ' Clearing SetFont makes the next file selection apply the memo font again.
         If xBoxNum >= 0 Then xBox(xBoxNum).SetFont = False
         If xTarget.i = x Then

@@ -149,8 +149,10 @@ Friend Class Form2
             e.Cancel = True
             Me.ShowInTaskbar = False
             タスクバーMI.Checked = False
+            Exit Sub
         End If
-        ' The timer is stopped and released so Tick no longer calls UpdateDT for this note.
+        ' When the note really closes, the timer is stopped and released so Tick no longer calls
+        ' UpdateDT for this note.
         If UpdateTimer IsNot Nothing Then
             UpdateTimer.Stop()
             UpdateTimer.Dispose()
@@ -304,6 +306,7 @@ Friend Class Form2
                 DTM.Align(Me)
             Case Keys.Delete
                 DTM.DelStick(xI)
+                Exit Sub
             Case Keys.Return
                 DTM.EditStick(xI)
             Case Keys.Escape

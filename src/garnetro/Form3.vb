@@ -147,11 +147,9 @@ Friend Class Form3
 
         ' 空行削除が設定されている場合、文頭の改行、空改行の削除
         If CheckList.GetItemChecked(3) Then
-            ' Without Multiline, ^ matches only the start of the string, so just one leading LF is
-            ' removed.
-            sFull = Regex.Replace(sFull, "^\n", "")  ' 文頭改行削除
+            sFull = Regex.Replace(sFull, "^([ 　\t]*\n)+", "")  ' 文頭改行削除
             '  空行(全角スペースやタブが混入した行も含む)も、改行1文字に置換
-            sFull = Regex.Replace(sFull, "\n[ 　\t]*\n", vbLf)
+            sFull = Regex.Replace(sFull, "\n([ 　\t]*\n)+", vbLf)
         End If
 
         '  メモの内容・種別をメモAtrに保存

@@ -50,11 +50,10 @@ Friend Class Form4
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox.KeyPress
-        ' Enter returns the key like OK but leaves DTM.鍵保持MI unchanged.
+        ' Enter does what OK does.
         If e.KeyChar = vbCr Then
             e.Handled = True
-            pwStr = TextBox.Text
-            Me.Close()
+            Btn_OK_Click(sender, e)
         End If
     End Sub
 End Class

@@ -167,4 +167,13 @@ Public Class MemoTests
         Assert.InRange(CInt(Math.Max(c.R, Math.Max(c.G, c.B))), 190, 230)
         t.Dispose()
     End Sub
+    <Fact>
+    Public Sub EmptyLineRemovalLeavesNoBlankLine()
+        Memo.NewStick()
+        Dim f3 = Memo.xMemoAtr(0).fm3
+        f3.TextBox.Text = vbCrLf & vbCrLf & "a" & vbCrLf & vbCrLf & vbCrLf & "b"
+        f3.CheckList.SetItemChecked(3, True)
+        f3.Btn_OK.PerformClick()
+        Assert.Equal("a" & vbCrLf & "b", Memo.xMemoAtr(0).Text)
+    End Sub
 End Class

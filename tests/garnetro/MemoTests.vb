@@ -18,12 +18,12 @@ Public Class MemoTests
     ''' <summary>
     ''' Closes the memo windows and reads the memo file again, as a new start does.
     ''' </summary>
-    Private Sub Restart()
+    Private Sub Restart(Optional plane As Integer = 0)
         For k As Integer = 0 To Dtm.xMemo.Max - 1
             Dtm.xMemoForm(k).Close()
         Next
         Dtm.xMemo.DirPath = Dir
-        Dtm.xMemo.Plane = 0
+        Dtm.xMemo.Plane = plane
         Invoke("MemoLoad")
         Invoke("MemoRead", New SizeF(96, 96))
     End Sub
@@ -258,5 +258,87 @@ Public Class MemoTests
             toggle.Invoke(Dtm, {Nothing, EventArgs.Empty})
             Assert.Equal(FormWindowState.Normal, Settled(f, FormWindowState.Normal))
         End Using
+    End Sub
+    Private Sub Key(i As Integer, k As Keys)
+        GetType(Form2).GetMethod("KeyIn", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Dtm.xMemoForm(i), {Dtm.xMemoForm(i), New KeyEventArgs(k)})
+    End Sub
+
+    <Fact>
+    Public Sub EnterInThePasswordDialogKeepsTheKeyAsOkDoes()
+        Dtm.鍵保持MI.Checked = False
+        Using f As New Form4
+            f.Show()
+            f.TextBox.Text = "secret"
+            f.CB鍵.Checked = True
+            GetType(Form4).GetMethod("TextBox1_KeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f.TextBox, New KeyPressEventArgs(vbCr)})
+        End Using
+        Assert.True(Dtm.鍵保持MI.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickFlipsOnlyAMarkOnItsOwnLine()
+        Using t As New TextBox With {.Text = "☐a" & vbCrLf & "plain"}
+            Assert.False(Dtm.TextCheckBox(t, 7))
+            Assert.Equal("☐a" & vbCrLf & "plain", t.Text)
+            Assert.True(Dtm.TextCheckBox(t, 1))
+            Assert.Equal("☑a" & vbCrLf & "plain", t.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EmptyLineRemovalLeavesNoBlankLine()
+        Dtm.NewStick()
+        Dim f3 = Dtm.xMemoAtr(0).fm3
+        f3.TextBox.Text = vbCrLf & vbCrLf & "a" & vbCrLf & vbCrLf & " " & vbCrLf & "b"
+        f3.CheckList.SetItemChecked(3, True)
+        f3.Bt_OK.PerformClick()
+        Assert.Equal("a" & vbCrLf & "b", Dtm.xMemoAtr(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub MemoMovedToTheNextSetKeepsItsPlace()
+        NewMemo("stay")
+        File.Copy(Path.Combine(Dir, "garnetro"), Path.Combine(Dir, "garnetro1"))
+        Dim i As Integer = NewMemo("go" & vbCrLf & "far")
+        Dim where As Point = Dtm.xMemoForm(i).Location
+        Dtm.MoveToMemo(i, 1)
+        Assert.DoesNotContain("go", MemoFile())
+        Restart(1)
+        Assert.Equal("go\r\nfar", Dtm.xMemoAtr(1).Text.Replace(vbCrLf, "\r\n"))
+        Assert.Equal(where.X, Dtm.xMemoForm(1).Location.X)
+    End Sub
+
+    <Fact>
+    Public Sub SetListCountsTheFilesInTheMemoFolder()
+        NewMemo("one")
+        File.Copy(Path.Combine(Dir, "garnetro"), Path.Combine(Dir, "garnetro1"))
+        GetType(DTM).GetMethod("メモ切替MI_DropDownOpening", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Dtm, {Nothing, EventArgs.Empty})
+        Assert.Equal(3, Dtm.メモ切替MI.DropDownItems.Count)
+        Assert.Equal("2 *new", Dtm.メモ切替MI.DropDownItems(2).Text)
+    End Sub
+
+    <Fact>
+    Public Sub TaskbarMemoKeepsTickingAfterItsCloseAndGoesOnASetSwitch()
+        Dim i As Integer = NewMemo("$time$")
+        Dim f As Form2 = Dtm.xMemoForm(i)
+        Dtm.ToggleTaskBar(i)
+        f.Close()
+        Assert.False(f.IsDisposed)
+        Assert.True(f.UpdateTimer IsNot Nothing AndAlso f.UpdateTimer.Enabled)
+        GetType(DTM).GetMethod("MemoSetSelect", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Dtm, {1})
+        Assert.True(f.IsDisposed)
+        Assert.Equal(0, Dtm.xMemo.Max)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteKeyLeavesTheNextFreeMemoInPlace()
+        NewMemo("first")
+        NewMemo("second")
+        Dtm.xMemoAtr(1).Adjust = False
+        Key(1, Keys.Down)
+        Dim where As Point = Dtm.xMemoForm(1).Location
+        Key(0, Keys.Delete)
+        Assert.Equal("second", Dtm.xMemoAtr(0).Text)
+        Assert.Equal(where, Dtm.xMemoAtr(0).Locate)
     End Sub
 End Class
