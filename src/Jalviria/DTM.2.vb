@@ -212,7 +212,7 @@ Partial Public Class DTM
                 End If
 
                 'HTML検索の拡張子判断
-                If d.Count > 13 Then Html検索MI.Checked = Boolean.Parse(d(13))
+                If d.Count > 13 Then Html検索MI.Checked = Boolean.Parse(d(13)) : xHtmlSearch = Html検索MI.Checked
 
                 If d.Count > 14 Then 拡張子MI.Checked = Boolean.Parse(d(14))
 

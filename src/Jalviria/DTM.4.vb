@@ -670,7 +670,7 @@ Partial Public Class DTM
                 bc = False
             Else
                 Select Case xTarget.ExtLow
-                    Case "", ".txt", ".html", ".🔐"
+                    Case "", ".txt", ".htm", ".html", ".🔐"
                         bc = True
                     Case Else
                         If MessageBox.Show("ファイルが変更されています。" & vbLf & xTarget.Name & " を上書きしますか？",

@@ -358,12 +358,11 @@ Partial Public Class DTM
 
         Using dlg As New ColorDialog With {.CustomColors = xBGColor, .Color = bgc}
             If dlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+            xBGColor = dlg.CustomColors
 
             If i >= 0 Then
                 xBox(i).UseFont = True
                 xBox(i).BgColor = dlg.Color
-                ' Custom colours are kept only when a box is selected.
-                xBGColor = dlg.CustomColors
                 SetMemoFont(i)
             Else
                 xBoxIni.BgColor = dlg.Color

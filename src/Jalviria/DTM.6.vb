@@ -678,6 +678,7 @@ ListSearch:
 
         ' The set changes only after the current one saves. With Max 0, Next always returns to set
         ' 0 instead of counting up.
+        Memo.CloseEditors()
         If Memo.Save() Then
 
             If Memo.xMemo.Max = 0 Then
@@ -703,6 +704,7 @@ ListSearch:
         ' Set 0 is the floor; Prev does nothing there.
         If 0 < Memo.xMemo.Plane Then
 
+            Memo.CloseEditors()
             If Memo.Save() Then
                 Memo.xMemo.Plane -= 1
                 Memo.ClearAll()
@@ -723,6 +725,7 @@ ListSearch:
         ' stay paired.
         If Memo.xMemo.Plane <= 0 Then Exit Sub
 
+        Memo.CloseEditors()
         If Memo.Save() Then
             ToggleMemoButton()
             Memo.xMemo.Plane = 0

@@ -338,9 +338,19 @@ Partial Friend Module Memo
     ''' <summary>
     ''' Closes every memo window before another memo set is read.
     ''' </summary>
-    Friend Sub ClearAll()
-        For i As Integer = 0 To xMemo.Max - 1
+    ''' <summary>
+    ''' Closes the open editors as their Cancel does, so a new memo not yet confirmed is removed
+    ''' from the current set. From the last memo down, as that removal moves the later ones.
+    ''' </summary>
+    Friend Sub CloseEditors()
+        For i As Integer = xMemo.Max - 1 To 0 Step -1
             If xMemoAtr(i).Edit Then xMemoAtr(i).fm3.Close()
+        Next
+    End Sub
+
+    Friend Sub ClearAll()
+        CloseEditors()
+        For i As Integer = 0 To xMemo.Max - 1
             ClearPicture(i)
             xMemoForm(i).ShowInTaskbar = False
             xMemoForm(i).Close()
@@ -354,6 +364,7 @@ Partial Friend Module Memo
     ''' </summary>
     Friend Sub ReMake()
         For i As Integer = 0 To xMemo.Max - 1
+            xMemoForm(i).ShowInTaskbar = False
             xMemoForm(i).Close()
             xMemoForm(i) = New Form2
             xMemoForm(i).Show(i)

@@ -242,16 +242,18 @@ Partial Public Class DTM
     End Sub
 
     Friend Sub SetPicture(i As Integer, file As String)
-        ClearPicture(i)
+        Dim keep As MemoAtr = xMemoAtr(i)
         InitImage(i)
         GetImage(i, file, 100)
-        If xMemoAtr(i).ImgFlg Then
-            ' A picture wider than half the working area starts zoomed down to that width.
-            Dim w As Integer = Screen.GetWorkingArea(xMemoForm(i)).Width \ 2
-            If xMemoAtr(i).Image.Width > w Then xMemoAtr(i).Zoom = 100.0F * w / xMemoAtr(i).Image.Width
-        Else
-            InitImage(i)
-        End If
+        Dim picture As MemoAtr = xMemoAtr(i)
+        xMemoAtr(i) = keep
+        ' A file that is no image leaves the memo's picture as it was.
+        If Not picture.ImgFlg Then Exit Sub
+        ClearPicture(i)
+        xMemoAtr(i) = picture
+        ' A picture wider than half the working area starts zoomed down to that width.
+        Dim w As Integer = Screen.GetWorkingArea(xMemoForm(i)).Width \ 2
+        If xMemoAtr(i).Image.Width > w Then xMemoAtr(i).Zoom = 100.0F * w / xMemoAtr(i).Image.Width
         LabelDraw(i)
         AlignAndSave()
     End Sub
@@ -265,9 +267,9 @@ Partial Public Class DTM
 
     Friend Sub ThisWidth(i As Integer)
         If xMemoAtr(i).Adjust Then
-            xMemo.WdMinA = xMemoForm(i).Width
+            xMemo.WdMinA = xMemoForm(i).Label.Width
         Else
-            xMemo.WdMinF = xMemoForm(i).Width
+            xMemo.WdMinF = xMemoForm(i).Label.Width
         End If
         ' The widths are saved for the current DPI, as the memo reader rescales them from it.
 #If JALVIRIA Then
@@ -329,6 +331,9 @@ Partial Public Class DTM
     Friend Sub MouseWheel(i As Integer, delta As Integer)
 #Else
     Friend Sub ZoomImage(i As Integer, delta As Integer)
+        ' A touchpad pinch arrives as a wheel turn with Ctrl held: with ピンチズーム checked only
+        ' that zooms.
+        If PinchZoomMI.Checked AndAlso (ModifierKeys And Keys.Control) = 0 Then Exit Sub
 #End If
         xWheelBusy = True
         Dim r As Integer = xMemoForm(i).Right

@@ -176,4 +176,44 @@ Public Class MemoTests
         f3.Btn_OK.PerformClick()
         Assert.Equal("a" & vbCrLf & "b", Memo.xMemoAtr(0).Text)
     End Sub
+    <Fact>
+    Public Sub SetSwitchWithANewMemoInTheEditorLeavesBothFilesRight()
+        NewMemo("keep")
+        Memo.NewStick()
+        Dim enabled As Boolean = Main.Bt_Next.Enabled
+        GetType(DTM).GetMethod("MemoSetNext", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Main, Nothing)
+        Assert.Equal(1, Memo.xMemo.Plane)
+        Assert.Equal(0, Memo.xMemo.Max)
+        Assert.Equal(enabled, Main.Bt_Next.Enabled)
+        Assert.Contains(vbCrLf & "1,96,", MemoFile())
+        Assert.False(File.Exists(Path.Combine(Dir, "garnetro1")))
+    End Sub
+
+    <Fact>
+    Public Sub MemoShrinksBackAfterItsPictureIsRemoved()
+        Memo.NewStick()
+        Dim i As Integer = Memo.xMemo.Max - 1
+        Memo.xMemoAtr(i).fm3.TextBox.Text = "pic"
+        Memo.xMemoAtr(i).fm3.CheckList.SetItemChecked(0, False)
+        Memo.xMemoAtr(i).fm3.Btn_OK.PerformClick()
+        Dim w As Integer = Memo.xMemoForm(i).Width
+        Dim png As String = Path.Combine(Dir, "pic.png")
+        Using bm As New Bitmap(300, 200)
+            bm.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Memo.SetPicture(i, png)
+        Assert.True(Memo.xMemoForm(i).Width > w)
+        Memo.DelPicture(i)
+        Assert.Equal(w, Memo.xMemoForm(i).Width)
+    End Sub
+
+    <Fact>
+    Public Sub RemakeReplacesATaskbarMemo()
+        Dim i As Integer = NewMemo("bar")
+        Dim old As Form2 = Memo.xMemoForm(i)
+        Memo.ToggleTaskBar(i)
+        Memo.ReMake()
+        Assert.True(old.IsDisposed)
+        Assert.Equal("bar", Memo.xMemoForm(i).Label.Text)
+    End Sub
 End Class

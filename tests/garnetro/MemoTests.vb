@@ -178,6 +178,9 @@ Public Class MemoTests
         Assert.True(Dtm.xMemoAtr(i).ImgFlg)
         Assert.Contains(",100,1,", MemoFile())
         Assert.Contains(png & vbCrLf & "pic", MemoFile())
+        Dtm.SetPicture(i, Path.Combine(Dir, "garnetro"))
+        Assert.True(Dtm.xMemoAtr(i).ImgFlg)
+        Assert.Contains(png & vbCrLf & "pic", MemoFile())
         Dtm.DelPicture(i)
         Assert.False(Dtm.xMemoAtr(i).ImgFlg)
         Assert.DoesNotContain(png, MemoFile())
@@ -340,5 +343,31 @@ Public Class MemoTests
         Key(0, Keys.Delete)
         Assert.Equal("second", Dtm.xMemoAtr(0).Text)
         Assert.Equal(where, Dtm.xMemoAtr(0).Locate)
+    End Sub
+    <Fact>
+    Public Sub PinchZoomLeavesAPlainWheelTurnAlone()
+        Dim png As String = Path.Combine(Dir, "pic.png")
+        Using bm As New Bitmap(40, 20)
+            bm.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Dim i As Integer = NewMemo("pic")
+        Dtm.SetPicture(i, png)
+        Dtm.PinchZoomMI.Checked = True
+        Dtm.ZoomImage(i, -240)
+        Assert.Equal(100.0F, Dtm.xMemoAtr(i).Zoom)
+        Dtm.PinchZoomMI.Checked = False
+        Dtm.ZoomImage(i, -240)
+        Assert.Equal(90.0F, Dtm.xMemoAtr(i).Zoom)
+    End Sub
+
+    <Fact>
+    Public Sub ThisWidthTwiceKeepsTheWidth()
+        Dim i As Integer = NewMemo("wide")
+        Dim w As Integer = Dtm.xMemoForm(i).Label.Width
+        ' The form is wider than its label, as with the border Windows draws round it.
+        Dtm.xMemoForm(i).Width = w + 6
+        Dtm.ThisWidth(i)
+        Dtm.ThisWidth(i)
+        Assert.Equal(w, Dtm.xMemoForm(i).Label.Width)
     End Sub
 End Class
