@@ -167,12 +167,20 @@ Public Class MemoTests
         Assert.Equal("a" & vbCrLf & "b", Clipboard.GetText())
     End Sub
 
-    <Fact>
-    Public Sub DroppedPictureIsShownSavedAndRemoved()
+    ''' <summary>
+    ''' A 40 x 20 PNG in the memo folder.
+    ''' </summary>
+    Private Function Picture() As String
         Dim png As String = Path.Combine(Dir, "pic.png")
         Using bm As New Bitmap(40, 20)
             bm.Save(png, Imaging.ImageFormat.Png)
         End Using
+        Return png
+    End Function
+
+    <Fact>
+    Public Sub DroppedPictureIsShownSavedAndRemoved()
+        Dim png As String = Picture()
         Dim i As Integer = NewMemo("pic")
         Dtm.SetPicture(i, png)
         Assert.True(Dtm.xMemoAtr(i).ImgFlg)
@@ -344,12 +352,10 @@ Public Class MemoTests
         Assert.Equal("second", Dtm.xMemoAtr(0).Text)
         Assert.Equal(where, Dtm.xMemoAtr(0).Locate)
     End Sub
+
     <Fact>
     Public Sub PinchZoomLeavesAPlainWheelTurnAlone()
-        Dim png As String = Path.Combine(Dir, "pic.png")
-        Using bm As New Bitmap(40, 20)
-            bm.Save(png, Imaging.ImageFormat.Png)
-        End Using
+        Dim png As String = Picture()
         Dim i As Integer = NewMemo("pic")
         Dtm.SetPicture(i, png)
         Dtm.PinchZoomMI.Checked = True
