@@ -470,11 +470,6 @@ Partial Friend Module Memo
         LabelDraw(i)
     End Sub
 
-    Friend Sub ToggleTaskBar(i As Integer)
-        xMemoForm(i).ShowInTaskbar = Not xMemoForm(i).ShowInTaskbar
-        xMemoForm(i).タスクバーMI.Checked = xMemoForm(i).ShowInTaskbar
-    End Sub
-
     Friend Sub TrayIconRedraw()
         DTM.NotifyIcon.Visible = False
         DTM.NotifyIcon.Visible = True

@@ -265,6 +265,11 @@ Partial Public Class DTM
         AlignAndSave()
     End Sub
 
+    Friend Sub ToggleTaskBar(i As Integer)
+        xMemoForm(i).ShowInTaskbar = Not xMemoForm(i).ShowInTaskbar
+        xMemoForm(i).タスクバーMI.Checked = xMemoForm(i).ShowInTaskbar
+    End Sub
+
     Friend Sub ThisWidth(i As Integer)
         If xMemoAtr(i).Adjust Then
             xMemo.WdMinA = xMemoForm(i).Label.Width

@@ -58,11 +58,6 @@ Partial Public Class DTM
         LabelDraw(i)
     End Sub
 
-    Friend Sub ToggleTaskBar(i As Integer)
-        xMemoForm(i).ShowInTaskbar = Not xMemoForm(i).ShowInTaskbar
-        xMemoForm(i).タスクバーMI.Checked = xMemoForm(i).ShowInTaskbar
-    End Sub
-
     Friend Sub DisplayCreateTime(i As Integer)
         MessageBox.Show("作成日：" & xMemoAtr(i).CreateTime, "Memo " & (i + 1).ToString, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
