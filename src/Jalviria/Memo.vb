@@ -336,9 +336,6 @@ Partial Friend Module Memo
     End Function
 
     ''' <summary>
-    ''' Closes every memo window before another memo set is read.
-    ''' </summary>
-    ''' <summary>
     ''' Closes the open editors as their Cancel does, so a new memo not yet confirmed is removed
     ''' from the current set. From the last memo down, as that removal moves the later ones.
     ''' </summary>
@@ -348,6 +345,9 @@ Partial Friend Module Memo
         Next
     End Sub
 
+    ''' <summary>
+    ''' Closes every memo window before another memo set is read.
+    ''' </summary>
     Friend Sub ClearAll()
         CloseEditors()
         For i As Integer = 0 To xMemo.Max - 1

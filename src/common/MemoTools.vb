@@ -336,9 +336,6 @@ Partial Public Class DTM
     Friend Sub MouseWheel(i As Integer, delta As Integer)
 #Else
     Friend Sub ZoomImage(i As Integer, delta As Integer)
-        ' A touchpad pinch arrives as a wheel turn with Ctrl held: with ピンチズーム checked only
-        ' that zooms.
-        If PinchZoomMI.Checked AndAlso (ModifierKeys And Keys.Control) = 0 Then Exit Sub
 #End If
         xWheelBusy = True
         Dim r As Integer = xMemoForm(i).Right

@@ -268,6 +268,9 @@ Friend Class Form2
     Private xDelta As Integer
     Private Sub Label_MouseWheel(sender As Object, e As MouseEventArgs) Handles Label.MouseWheel
         Dim w As Integer
+        ' A touchpad pinch arrives as a wheel turn with Ctrl held: with ピンチズーム checked only
+        ' that zooms, and a plain turn leaves the memo as it is.
+        If DTM.PinchZoomMI.Checked AndAlso (ModifierKeys And Keys.Control) = 0 Then Exit Sub
         '単体のメモの場合、Labelに画像がセットされている時
         If Label.Image IsNot Nothing Then
             '回転方向が変わったらリセットする

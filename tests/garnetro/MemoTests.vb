@@ -358,12 +358,22 @@ Public Class MemoTests
         Dim png As String = Picture()
         Dim i As Integer = NewMemo("pic")
         Dtm.SetPicture(i, png)
+        Dtm.透明化MI.Checked = False
+        Dtm.透明化MI.PerformClick()
         Dtm.PinchZoomMI.Checked = True
-        Dtm.ZoomImage(i, -240)
+        Wheel(i, -240)
         Assert.Equal(100.0F, Dtm.xMemoAtr(i).Zoom)
+        Assert.Equal(Dtm.xTransparency.Memo, Dtm.xMemoForm(i).Opacity, 2)
         Dtm.PinchZoomMI.Checked = False
-        Dtm.ZoomImage(i, -240)
+        Wheel(i, -240)
         Assert.Equal(90.0F, Dtm.xMemoAtr(i).Zoom)
+        Assert.Equal(1.0, Dtm.xMemoForm(i).Opacity)
+        Dtm.透明化MI.PerformClick()
+    End Sub
+
+    Private Sub Wheel(i As Integer, delta As Integer)
+        Dim f As Form2 = Dtm.xMemoForm(i)
+        GetType(Form2).GetMethod("Label_MouseWheel", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f.Label, New MouseEventArgs(MouseButtons.None, 0, 0, 0, delta)})
     End Sub
 
     <Fact>
