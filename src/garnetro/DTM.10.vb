@@ -205,6 +205,8 @@ Partial Public Class DTM
             End If
         Catch ex As IO.IOException
             MsgBox("失敗した！失敗した！")
+            ' Without the new file there is no time to set and nothing new to list.
+            If Not IO.File.Exists(NewFile) Then Exit Sub
         End Try
 
         ' A copy in the same box gets the original time plus 1 ms, so the two files keep distinct
@@ -311,9 +313,9 @@ Partial Public Class DTM
         End If
         For i As Integer = 0 To D.Count - 1
             Dim FN As String = D(i).Substring(D(i).LastIndexOf("\") + 1)
-            ' Folders ending in "files" are treated as HTML resource folders and hidden.
-            ' DispSubDir uses the same rule.
-            If Not FN.EndsWith("files") Then
+            ' Folders ending in ".files" or "_files" are treated as HTML resource folders and
+            ' hidden. DispSubDir uses the same rule.
+            If Not (FN.EndsWith(".files") OrElse FN.EndsWith("_files")) Then
                 MIDir(n) = New ToolStripMenuItem() With {.Name = "SubDir" & n, .Text = FN, .Image = xIcon.NFOL}
                 サブフォルダMI.DropDownItems.Add(MIDir(n))
                 AddHandler MIDir(n).Click, AddressOf MIDir_Click
@@ -342,7 +344,7 @@ Partial Public Class DTM
         If xBox(xBoxNum).Path <> xBox(xBoxNum).TopDir Then Return True
         Dim D() As String = IO.Directory.GetDirectories(xBox(xBoxNum).Path)
         For i As Integer = 0 To D.Length - 1
-            If D(i).EndsWith("files") = False Then Return True
+            If Not (D(i).EndsWith(".files") OrElse D(i).EndsWith("_files")) Then Return True
         Next
         Return False
     End Function

@@ -57,7 +57,12 @@ Partial Public Class DTM
             If IO.File.Exists(FileMove) Then
                 MsgBox("同名のファイルがあります！")
             Else
-                If Flag Then IO.File.Copy(filename, FileMove) Else IO.File.Move(filename, FileMove)
+                Try
+                    If Flag Then IO.File.Copy(filename, FileMove) Else IO.File.Move(filename, FileMove)
+                Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                    ' A folder, or a file that cannot be read, is reported and the rest go on.
+                    MsgBox("失敗した！失敗した！" & vbLf & filename)
+                End Try
             End If
         Next
         FileListReselect()
@@ -235,7 +240,7 @@ Partial Public Class DTM
             ' Opens the browser's own find box and types the pattern into it; the listed
             ' characters are wrapped in braces so SendKeys types them literally.
             SendKeys.Send("^f")
-            SendKeys.Send(Regex.Replace(FindBox.Text, "[+^%~()Then]", "{$0}"))
+            SendKeys.Send(Regex.Replace(FindBox.Text, "[+^%~(){}\[\]]", "{$0}"))
             Return True
         End If
 

@@ -322,10 +322,10 @@ Partial Public Class DTM
             Case "☒"
                 remStr = "☐"
             Case Else
-                ' Walks back one character at a time until a mark or the start of the line is
-                ' found.
-                If pos > 0 AndAlso tBox.Text(pos - 1) <> vbLf Then
-                    Return TextCheckBox(tBox, pos - 1)
+                ' Goes back to the nearest mark between pos and the start of its line, if any.
+                If pos > 0 Then
+                    Dim k As Integer = tBox.Text.LastIndexOfAny("☐☑☒".ToCharArray(), pos - 1, pos - tBox.Text.LastIndexOf(vbLf, pos - 1) - 1)
+                    If k >= 0 Then Return TextCheckBox(tBox, k)
                 End If
                 Return False
         End Select

@@ -831,9 +831,10 @@ Partial Public Class DTM
                                 ' Uri throws on hosts it cannot parse. Then the name is not
                                 ' converted, and "xn--" is changed to "Xn--".
                                 Dim TU As Uri = New Uri(tmp)
-                                moji = tmp.Replace(TU.Host, idn.GetUnicode(TU.Host))
+                                moji = moji.Replace(TU.Host, idn.GetUnicode(TU.Host))
                                 tmp = regex1.Match(moji).ToString
                             Catch ex As Exception
+                                moji = moji.Replace(tmp, tmp.Replace("://xn--", "://Xn--"))
                                 tmp = tmp.Replace("://xn--", "://Xn--")
                             End Try
                         End If

@@ -154,8 +154,8 @@ Partial Public Class DTM
                                 ReDim Preserve LcMI(m)
                                 LcMI(m) = MIRun(i).DropDownItems
                                 i += 1
-                            ElseIf MItext.StartsWith("--<") AndAlso m > 0 Then
-                                m -= 1
+                            ElseIf MItext.StartsWith("--<") Then
+                                If m > 0 Then m -= 1
                             ElseIf MItext.IndexOf(",") < 1 Then '1つのみの値
                                 If Not MItext.StartsWith("ICON") Then LcMI(m).Add("-") 'セパレーター
                             Else
@@ -410,12 +410,13 @@ Partial Public Class DTM
             End If
             s1 += vbCrLf
         Next
-        ' An IOException is ignored without any message.
+        ' An IOException is reported, and the settings stay unsaved.
         Try
             Using sw As New StreamWriter(Configfile)
                 sw.Write(s1)
             End Using
         Catch ex As IO.IOException
+            MsgBox("ファイルが使用中のため設定を保存できませんでした。")
         End Try
     End Sub
 
@@ -627,8 +628,9 @@ Partial Public Class DTM
                     File.SetLastWriteTime(s1, t2)
                     conut += 1
                 End If
-            Catch ex As IO.IOException
-                ' A failing file is reported, and the loop continues with the next one.
+            Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                ' A failing file, a read-only one too, is reported, and the loop continues with the
+                ' next one.
                 MessageBox.Show("ファイルの更新に失敗しました！" + vbLf + s1, "Write Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Next

@@ -28,6 +28,7 @@ Partial Public Class DTM
                     ' Start from the xBoxIni defaults so sort, crypt and key settings from the
                     ' folder this box held before do not carry over.
                     xBox(i) = xBoxIni
+                    BOX(i).ForeColor = Color.Black
                     Dim folderList As String() = .SelectedPath.Split("\"c) 'フォルダ名を取得
                     ' A drive root such as "C:\" splits into a last element of "", so the whole
                     ' path becomes the name.

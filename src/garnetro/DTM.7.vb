@@ -84,6 +84,9 @@ Partial Public Class DTM
                     decodeHost = decodeHost.Replace("xn--", "XN--")
                 End If
                 Dim decodeUrl As String = rtStr.Replace(uriHost, decodeHost)
+                ' A host the text does not hold as parsed (capitals, or user info before it) is
+                ' marked as an unconverted one is, so the loop moves on.
+                If decodeUrl = rtStr Then decodeUrl = rtStr.Replace(url, url.Replace("://xn--", "://Xn--"))
                 rtStr = decodeUrl
             Catch ex As Exception
                 rtStr = rtStr.Replace("://xn--", "://Xn--")

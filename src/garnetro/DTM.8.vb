@@ -105,7 +105,7 @@ Partial Public Class DTM
         Const DefH As Double = 16 * 37.5
 
         For Each sFile In FileNames
-            If Regex.IsMatch(sFile, "^" & Regex.Escape(xBox(xTarget.i).Path)) Then
+            If Regex.IsMatch(sFile, "^" & Regex.Escape(xBox(xTarget.i).Path & "\")) Then
                 s = Regex.Replace(sFile, "^" & Regex.Escape(xBox(xTarget.i).Path & "\"), "")
             Else
                 s = "file:///" & sFile
@@ -119,8 +119,7 @@ Partial Public Class DTM
                 Select Case Path.GetExtension(sFile).ToLower
                     Case ".jpg", ".png", ".gif", ".bmp", ".jpeg", ".jfif", ".ico"
                         '画像リサイズ
-                        Dim stream As New FileStream(sFile, FileMode.Open, FileAccess.Read)
-                        Using img As Image = Image.FromStream(stream)
+                        Using stream As New FileStream(sFile, FileMode.Open, FileAccess.Read), img As Image = Image.FromStream(stream)
                             ' ratio is width over height, and the cap grows as the image gets
                             ' taller. Landscape gets 512. Ratio 0.75 gives 512 - 264 * 0.75 + 264
                             ' = 578. Ratio 0.6 gives 600 - 230.4 + 256 = 626. Ratio 0.5 gives 600
@@ -143,7 +142,6 @@ Partial Public Class DTM
                                 sFile = "<img src=""" & s & """>" & vbCrLf
                             End If
                         End Using
-                        stream.Close()
                     Case ".mp4", ".mov"
                         sFile = "<video src=""" & s & """ controls width=""100%""></video>" & vbCrLf
                     Case ".mp3", ".m4a"
@@ -176,7 +174,7 @@ Partial Public Class DTM
 
         ' A BASE tag already inside HEAD is left alone. Otherwise every <HEAD>, in any case, gets
         ' the box folder BASE added after it.
-        If Not Regex.IsMatch(s, "(?<=<HEAD>).*?<BASE .*?>(?=.*?</HEAD>)", RegexOptions.IgnoreCase) Then
+        If Not Regex.IsMatch(s, "(?<=<HEAD>).*?<BASE .*?>(?=.*?</HEAD>)", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
             s = Regex.Replace(s, "<HEAD>", BASE, RegexOptions.IgnoreCase)
         End If
 
@@ -327,8 +325,8 @@ Partial Public Class DTM
                         Return False
                     Else
                         ' On other decrypt failures the file is read as plain text in the
-                        ' requested encoding, and the function still returns True.
-                        ReadTextMojiCode(MojiCode)
+                        ' requested encoding, and the function returns whether that read worked.
+                        If Not ReadTextMojiCode(MojiCode) Then Return False
                     End If
                 End If
             End If
@@ -379,7 +377,7 @@ Partial Public Class DTM
     End Function
 
     Private Function ReadText(ByVal enCode As String) As Boolean
-        ' Only IOException is caught; other exceptions reach the caller.
+        ' Only IOException and a denied access are caught; other exceptions reach the caller.
         Try
             Select Case enCode
                 Case "UTF8"
@@ -408,7 +406,7 @@ Partial Public Class DTM
                     ReadTextUTF(True)
             End Select
 
-        Catch ex As IOException
+        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
             Return False
         End Try
         Return True
@@ -426,8 +424,7 @@ Partial Public Class DTM
         '拡張文字コードの探索
         Dim I As Integer = b.Count
         ' J is the first zero byte. With none, UTF-16 and UTF-32 are ruled out and the UTF-8,
-        ' UTF-7 and Japanese checks run. The later stages are still reached when those checks
-        ' settle nothing.
+        ' UTF-7 and Japanese checks run. When those checks settle nothing, UTF-8 stands.
         Dim J As Integer = Array.IndexOf(b, CByte(0))
 
         If J < 0 Then
@@ -491,6 +488,7 @@ Partial Public Class DTM
                 End If
                 Exit Sub
             End If
+            Exit Sub
         End If
 
         '文字数が奇数の時UTF-8
@@ -583,18 +581,18 @@ Partial Public Class DTM
         '0がループする時UTF-16
         CNTdq = 0
         ' Counts the byte 48 ("0") at even and odd offsets over the first 200 bytes. Because the
-        ' length is even, K + 1 never passes the end. More hits at even offsets pick UTF-16BE; a
-        ' tie or fewer picks UTF-16LE.
+        ' length is even, K + 1 never passes the end. More hits at odd offsets ("0" is 00 30 in
+        ' UTF-16BE) pick UTF-16BE; a tie or fewer picks UTF-16LE.
         c = 199
         If I <= c Then
             c = I - 1
         End If
         For K As Integer = 0 To c Step 2
             If b(K) = 48 Then
-                CNTdq += 1
+                CNTdq -= 1
             End If
             If b(K + 1) = 48 Then
-                CNTdq -= 1
+                CNTdq += 1
             End If
         Next
 

@@ -223,7 +223,8 @@ Partial Public Class DTM
                     End If
                 End If
             Catch ex As Exception
-                TextFN.Text = xTarget.Name : Exit Sub
+                ' Once the file has moved, its new name stands even if a folder could not follow.
+                If Not File.Exists(fp) Then TextFN.Text = xTarget.Name : Exit Sub
             End Try
             TextFN.Modified = False
             With xTarget

@@ -85,6 +85,7 @@ Friend Class FormT
 
     Private Sub FormT_Closed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         Timer.Stop()
+        RemoveHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
         ' xI stays -1 if the form closes before Load has assigned a slot.
         If xI >= 0 Then
             DTM.xTimer(xI).Used = False
@@ -376,6 +377,8 @@ Friend Class FormT
                 ' becomes 2, so the tick is two seconds late.
                 If ns - xSetSec < -30 Then 'xSetSec ≧ 30
                     ns += 60
+                ElseIf ns - xSetSec > 30 Then ' xSetSec near 0 and the tick early, e.g. 0 and 59 give -1.
+                    ns -= 60
                 End If
                 Dim x As Integer = ns - xSetSec
                 ' The minute boundary is meant to land on second xSetSec. If a tick arrives 1-2 s
@@ -434,10 +437,12 @@ Friend Class FormT
                 ' the PC suspends.
                 If ComBox.SelectedIndex = 1 Or ComBox.SelectedIndex = 2 Or ComBox.SelectedIndex = 3 Then
                     xResult = DialogResult.None
-                    Task.Run(Sub() PowerDown(ComBox.SelectedIndex))
+                    Dim id As Integer = ComBox.SelectedIndex
+                    Task.Run(Sub() PowerDown(id))
                 End If
                 TopMost = True
-                Task.Run(Sub()
+                ' The notice runs on the UI thread, after this tick.
+                BeginInvoke(New MethodInvoker(Sub()
                              Activate()
                              ' Stops message boxes from stacking up when auto-restart expires
                              ' again while one is still open.
@@ -450,7 +455,7 @@ Friend Class FormT
                                  TopMost = 前面表示MI.Checked
                                  xTOM = False
                              End If
-                         End Sub)
+                         End Sub))
 
             End If
         End If

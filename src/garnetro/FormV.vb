@@ -12,10 +12,10 @@ Public Class FormV
     Private Sub FormV_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Height is set to the current width, so the window always opens square.
         Me.Size = New Size(Me.Size.Width, Me.Size.Width)  '正方
-        ' fc keeps the starting back colour and bc the starting fore colour; double-click swaps
+        ' fc keeps the starting fore colour and bc the starting back colour; double-click swaps
         ' them to invert the text.
-        fc = TextBox.BackColor
-        bc = TextBox.ForeColor
+        fc = TextBox.ForeColor
+        bc = TextBox.BackColor
         Me.Text = xTitle
         If xWeb Then
             '本物のHTML 

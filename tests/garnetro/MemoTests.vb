@@ -293,6 +293,9 @@ Public Class MemoTests
             Assert.Equal("☐a" & vbCrLf & "plain", t.Text)
             Assert.True(Dtm.TextCheckBox(t, 1))
             Assert.Equal("☑a" & vbCrLf & "plain", t.Text)
+            t.Text = "☐" & New String("a"c, 60000)
+            Assert.True(Dtm.TextCheckBox(t, 60000))
+            Assert.StartsWith("☑", t.Text)
         End Using
     End Sub
 
