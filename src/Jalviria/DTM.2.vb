@@ -506,8 +506,8 @@ Partial Public Class DTM
                         ReDim Preserve writeCollection(depth)
                         writeCollection(depth) = MIRun(c).DropDownItems
                         c += 1
-                    ElseIf ss.StartsWith("--<") AndAlso depth > 0 Then
-                        depth -= 1
+                    ElseIf ss.StartsWith("--<") Then
+                        If depth > 0 Then depth -= 1
                     ElseIf ss.IndexOf(",") < 1 Then
                         If ss.StartsWith("ICON=OFF") Then
                             Ico = False
@@ -553,7 +553,7 @@ Partial Public Class DTM
             s = s.Substring(0, c + 4)
         End If
 
-        If s.Contains(".exe") Then
+        If s.IndexOf(".exe", System.StringComparison.OrdinalIgnoreCase) >= 0 Then
             If ico Then
                 c = Memo.SetIcon(MIRun(i).Image, s)
                 ' SetIcon returns 0 when the file has no icon and a negative value when the file

@@ -455,6 +455,7 @@ Partial Public Class DTM
                 Dim fnd As String()
                 If .ShowDialog() = DialogResult.OK Then
                     xBox(i) = xBoxIni
+                    BOX(i).ForeColor = Color.Black
                     fnd = .SelectedPath.Split("\"c)
                     ' For a drive root such as "C:\", the last split part is empty, so the whole
                     ' path becomes the name.
@@ -708,6 +709,7 @@ Partial Public Class DTM
             If forced OrElse xTarget.File <> xEditFile.TargetFile Then
                 xEditFile.Watcher.EnableRaisingEvents = False
                 RemoveHandler xEditFile.Watcher.Changed, AddressOf ExEditFileChanged
+                xEditFile.Watcher.Dispose()
                 xEditFile.Watcher = Nothing
                 xEditFile.TargetFile = ""
             End If

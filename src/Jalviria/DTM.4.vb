@@ -418,10 +418,9 @@ Partial Public Class DTM
                     MojiCodeTabColorSet("SJIS")
                     Exit Sub
                 End If
+                ' With allowJIS False (UTF-8 chosen), the UTF-8 reading stands.
+                Exit Sub
             Else
-                ' Only one case falls through to the checks below: no null byte, a replacement
-                ' character that is not literal, and allowJIS False. In that case i is -1 at the
-                ' first-null test further down.
                 Exit Sub
             End If
         End If
@@ -518,10 +517,11 @@ Partial Public Class DTM
                 ' bc = 6 gives e = 5 and i = 0, 2, 4.
                 If bc <= e Then e = bc - 1
                 For i = 0 To e Step 2
-                    ' Counts 0x30 bytes at even positions against odd positions in the first 200
-                    ' bytes. A positive balance picks BE, and zero or negative picks LE.
-                    If bs(i) = 48 Then j += 1
-                    If bs(i + 1) = 48 Then j -= 1
+                    ' Counts 0x30 bytes at odd positions ("0" is 00 30 in BE) against even
+                    ' positions in the first 200 bytes. A positive balance picks BE, and zero or
+                    ' negative picks LE.
+                    If bs(i) = 48 Then j -= 1
+                    If bs(i + 1) = 48 Then j += 1
                 Next
                 If j > 0 Then
                     Me.MojiCode.SelectedItem = "UTF-16BE"

@@ -149,8 +149,11 @@ Partial Public Class DTM
                 End If
 
             Catch ex As Exception
-                TextBoxFN.Text = xTarget.Name
-                Exit Sub
+                ' Once the note has moved, its new name stands even if a folder could not follow.
+                If Not System.IO.File.Exists(newfile) Then
+                    TextBoxFN.Text = xTarget.Name
+                    Exit Sub
+                End If
             End Try
 
             ' The target fields are updated before the rewrite below, so the rewrite is done under
@@ -653,6 +656,8 @@ Partial Public Class DTM
 
         Catch ex As System.IO.IOException
             MsgBox("失敗した！失敗した！")
+            ' Without the new file there is no time to set and nothing new to list.
+            If Not System.IO.File.Exists(ff) Then Exit Sub
         End Try
 
         ' A copy in the same box gets a write time 1 ms later than the original, so the two never
@@ -756,9 +761,9 @@ Partial Public Class DTM
         Dim f As String  'フォルダ名（最後の\より右）
         For h As Integer = 0 To System.Linq.Enumerable.Count(s) - 1
             f = s(h).Substring(s(h).LastIndexOf("\") + 1)
-            ' Folders ending in "files" are skipped, which hides HTML asset folders such as
-            ' x.files and x_files.
-            If Not f.EndsWith("files") Then
+            ' Folders ending in ".files" or "_files" are skipped, which hides HTML asset folders
+            ' such as x.files and x_files.
+            If Not (f.EndsWith(".files") OrElse f.EndsWith("_files")) Then
                 MIDir(i) = New ToolStripMenuItem With {
                    .Name = "SubDir" & CStr(i),
                    .Text = f,

@@ -41,13 +41,13 @@ Partial Public Class DTM
         Dim xDIR() As String
 
         ' Below the top folder ".." is always offered, so True. At the top, folders whose path
-        ' ends in "files" are ignored; False means no other subfolder exists.
+        ' ends in ".files" or "_files" are ignored; False means no other subfolder exists.
         If xBox(xBoxNum).Path <> xBox(xBoxNum).TopDir Then
             Return True
         Else
             xDIR = Directory.GetDirectories(xBox(xBoxNum).Path)
             For Each wD In xDIR
-                If Not wD.EndsWith("files") Then
+                If Not (wD.EndsWith(".files") OrElse wD.EndsWith("_files")) Then
                     Return True
                 End If
             Next
@@ -408,11 +408,16 @@ Partial Public Class DTM
                 Continue For
             End If
 
-            If DragCopyMode Then
-                File.Copy(DropPath, ListItemFileName)
-            Else
-                File.Move(DropPath, ListItemFileName)
-            End If
+            Try
+                If DragCopyMode Then
+                    File.Copy(DropPath, ListItemFileName)
+                Else
+                    File.Move(DropPath, ListItemFileName)
+                End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                ' A folder, or a file that cannot be read, is reported and the rest go on.
+                MsgBox("失敗した！失敗した！" & vbLf & DropPath)
+            End Try
         Next
 
         FileListReselect()
@@ -536,9 +541,9 @@ ListSearch:
                                             Activate()
                                             WebBrowser.Focus()
                                             SendKeys.Send("^f")
-                                            ' SendKeys treats + ^ % ~ ( ) as key codes, so each is
-                                            ' wrapped in braces to be typed literally.
-                                            SendKeys.Send(Regex.Replace(TextBoxFind.Text, "[+^%~()]", "{$0}"))
+                                            ' SendKeys treats + ^ % ~ ( ) { } [ ] as key codes, so
+                                            ' each is wrapped in braces to be typed literally.
+                                            SendKeys.Send(Regex.Replace(TextBoxFind.Text, "[+^%~(){}\[\]]", "{$0}"))
                                             Exit Sub
                                         End If
                                         Continue For

@@ -26,6 +26,7 @@ Partial Public Class DTM
         CheckTextBoxChanged()
         If Memo.FileExecute(xEditor, xTarget.File) Then
             If xEditFile.TargetFile <> xTarget.File Then
+                AbortWatcher(True)
                 xEditFile.TargetFile = xTarget.File
                 xEditFile.LastCall = Now()
                 xEditFile.Watcher = New FileSystemWatcher With {.Path = xTarget.Path, .Filter = xTarget.Name, .NotifyFilter = NotifyFilters.FileName Or NotifyFilters.LastWrite, .SynchronizingObject = Me}

@@ -69,6 +69,7 @@ Friend Class FormT
     Private Sub FormT_Closed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
         Timer1.Stop()
+        RemoveHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
         If xI >= 0 Then
             xTimer(xI).Used = False
             xTimer(xI).Form = Nothing
@@ -400,8 +401,10 @@ Friend Class FormT
                 ' over. If the clock is ahead (diff 1 or 2), the next minute is shortened to 58
                 ' ticks. If it is behind (diff -1), the next minute is lengthened to 60 ticks.
                 ' Near the top of the minute a large negative diff means the minute wrapped:
-                ' xSetSec 59 and now 0 gives 0-59=-59, so 60 is added and the diff is 1.
+                ' xSetSec 59 and now 0 gives 0-59=-59, so 60 is added and the diff is 1; xSetSec 0
+                ' and now 59 gives 59, so 60 is taken off and the diff is -1.
                 If ss - xSetSec < -30 Then ss += 60     '　1分をまたいだ場合
+                If ss - xSetSec > 30 Then ss -= 60
                 Select Case ss - xSetSec
                     Case 1
                         xTcs = 58

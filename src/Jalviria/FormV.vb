@@ -9,8 +9,8 @@ Public Class FormV
     Private Sub FormV_Load(sender As Object, e As EventArgs) Handles Me.Load
         Size = New Size(Size.Width, Size.Width)
         Opacity = 0.875
-        fc = TextBox.BackColor
-        bc = TextBox.ForeColor
+        fc = TextBox.ForeColor
+        bc = TextBox.BackColor
         xTitle = Text
     End Sub
 

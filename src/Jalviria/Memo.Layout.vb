@@ -685,9 +685,10 @@ Partial Friend Module Memo
                             '  Uriクラスを使った正規URLかどうか判断する
                             Try
                                 Dim TU As Uri = New Uri(tmp)
-                                moji = tmp.Replace(TU.Host, idn.GetUnicode(TU.Host))
+                                moji = moji.Replace(TU.Host, idn.GetUnicode(TU.Host))
                                 tmp = regex1.Match(moji).ToString
                             Catch ex As Exception
+                                moji = moji.Replace(tmp, tmp.Replace("://xn--", "://Xn--"))
                                 tmp = tmp.Replace("://xn--", "://Xn--")
                             End Try
                         End If
