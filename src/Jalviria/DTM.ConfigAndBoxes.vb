@@ -8,7 +8,7 @@ Partial Public Class DTM
 
     'garnetro variables
 
-    Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub DTM_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         BOX(0).Focus()      '初期時点でFormにフォーカスしない
         Me.Visible = False  'この時点で見えなくても一応非表示にする
         ' The tray icon appears only after the startup wait.

@@ -223,7 +223,7 @@ Partial Public Class DTM
     '　NotifyIcon1のクリックイベント
     '　メモとタイマーを前面に表示する
     '-------------------------------------------------------------------------------
-    Private Sub NotifyIcon1_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon.MouseClick
+    Private Sub NotifyIcon_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon.MouseClick
         ' Only a left click counts. A click that arrives while a previous one is still being
         ' judged is ignored.
         If (e.Button And MouseButtons.Left) <> MouseButtons.Left OrElse xNFIClick Then Exit Sub
@@ -259,7 +259,7 @@ Partial Public Class DTM
     '-------------------------------------------------------------------------------
     '　NotifyIcon1のダブルクリックイベント（フォームの再表示）
     '-------------------------------------------------------------------------------
-    Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
+    Private Sub NotifyIcon_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
         If (e.Button And MouseButtons.Left) = MouseButtons.Left Then
             Visible = True  'TaskBarに表示
             If WindowState = FormWindowState.Minimized Then WindowState = FormWindowState.Normal
@@ -274,7 +274,7 @@ Partial Public Class DTM
     '　フォームのクローズ禁止（非表示にする）
     '　鍵保持でなければ暗号キー情報を消す
     '-------------------------------------------------------------------------------
-    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub DTM_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Only a user close is turned into hiding. Application.Exit and Windows shutdown use other
         ' close reasons, so they pass through and the program can end.
         If e.CloseReason <> CloseReason.UserClosing Then Exit Sub

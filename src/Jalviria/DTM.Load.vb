@@ -2,9 +2,9 @@ Namespace Jalviria
 Partial Public Class DTM
     Inherits Form
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DTM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '  Init_
-        '   (Form1_Load)
+        '   (DTM_Load)
         NotifyIcon.Visible = False
 
         'OSのバージョン取得 10:Win10 11:Win11
@@ -352,7 +352,7 @@ Partial Public Class DTM
 
     Private Sub SetMemoFont(ByVal i As Integer)
         '  SetMemoFont
-        '   (Form1_Load/BOX00_Click)
+        '   (DTM_Load/BOX00_Click)
 
         If i >= 0 Then
             TextBox.Font = xBox(i).Font
@@ -408,7 +408,7 @@ Partial Public Class DTM
 
     Private Sub SetContextMenuIcon()
         '  SetContextMenuIcon
-        '   (Form1_Load)
+        '   (DTM_Load)
 
         新規メモMI.Image = Memo.xIcon.新規
         If xEditor.ToLower <> "notepad.exe" Then
@@ -467,7 +467,7 @@ Partial Public Class DTM
     End Sub
 
     '  SetLaunch
-    '   (Form1_Load)
+    '   (DTM_Load)
     '''''''''''''''''''''''''''''''''''''''''''''''''''''
     'ランチメニュー作成
     '    ※[その他(O)]は、配列のサブメニューをもたない
@@ -585,7 +585,7 @@ Partial Public Class DTM
 
     Private Sub Init_xBox()
         '  Init_xBox
-        '   (Form1_Load)
+        '   (DTM_Load)
         For i = 0 To BOXAMAX - 1
             ' Every box starts from xBoxIni with its own name, e.g. "BOX 01".
             xBox(i) = xBoxIni

@@ -496,7 +496,7 @@ Partial Public Class DTM
                                     TargetFileDisplay()
                                     WaitWWWComplete()
                                 End If
-                                If SerchTargetFile(True) Then Exit Sub
+                                If SearchTargetFile(True) Then Exit Sub
                                 GoTo ListSearch
                         End Select
                     End If
@@ -510,7 +510,7 @@ Partial Public Class DTM
                         Application.DoEvents()
                     End If
 
-                    If SerchTargetFile(False) Then
+                    If SearchTargetFile(False) Then
                         Exit Sub
                     End If
 
@@ -537,7 +537,7 @@ ListSearch:
                                     Case ".htm", ".html", ".mht", ".mhtml"
                                         FileListBox.SelectedIndex = ListIndex
                                         WaitWWWComplete()
-                                        If SerchTargetFile(True) Then
+                                        If SearchTargetFile(True) Then
                                             Activate()
                                             WebBrowser.Focus()
                                             SendKeys.Send("^f")
@@ -560,7 +560,7 @@ ListSearch:
                             FileListBox.SelectedIndex = ListIndex
                             WaitForInterrupt(0)
                             xInSearch = False
-                            If SerchTargetFile(False) Then
+                            If SearchTargetFile(False) Then
                                 Exit Sub
                             End If
                     End Select
@@ -575,7 +575,7 @@ ListSearch:
     End Sub
 
 
-    Private Function SerchTargetFile(HtmlMode As Boolean) As Boolean
+    Private Function SearchTargetFile(HtmlMode As Boolean) As Boolean
 
         Dim FileText As String
         Dim matchs As MatchCollection

@@ -155,7 +155,7 @@ Partial Public Class DTM
         Credit &= "本ソフトはフリーウヱアです。" & vbLf & "個人、法人問わず無料でご利用いただけます。" & vbLf & vbLf
         Credit &= "寄付歓迎です。" & vbLf & "390円であれば寄付してもいいかなと思われた方は、" & vbLf & "PayPay ID: sample_id までよろしくお願いします。"
     End Function
-    Private Sub TrackBar1_Scroll(sender As Object, e As EventArgs) Handles TrackBar.Scroll
+    Private Sub TrackBar_Scroll(sender As Object, e As EventArgs) Handles TrackBar.Scroll
         Try
             WebBrowser.ActiveXInstance.ExecWB(63, 1, xZoom(TrackBar.Value), 0)
             If FitCheck.Checked Then FitCheck.Checked = False
@@ -275,19 +275,19 @@ Partial Public Class DTM
         If form2.DialogResult = Windows.Forms.DialogResult.OK Then FileListReselect()
         form2.Dispose()
     End Sub
-    Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBox.KeyDown
+    Private Sub TextBox_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBox.KeyDown
         If e.KeyCode <> Keys.OemQuotes Or (e.Modifiers And Keys.Control) <> Keys.Control Then Return
         TextBox.SelectedText = "☐"
         TextBox.Modified = True
     End Sub
-    Private Sub TextBox1_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragEnter
+    Private Sub TextBox_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) = True Then
             e.Effect = DragDropEffects.Copy
         Else
             e.Effect = DragDropEffects.None
         End If
     End Sub
-    Private Sub TextBox1_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragDrop
+    Private Sub TextBox_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragDrop
         Dim FileName() As String = e.Data.GetData(DataFormats.FileDrop, False)
         For Each f In FileName
             Dim pos As Integer = TextBox.SelectionStart

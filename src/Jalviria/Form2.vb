@@ -69,7 +69,7 @@ Friend Class Form2
         ' Captured before the click changes ShowFlg, so DoubleClick can tell whether the memo was
         ' hidden before the first click.
         xShow = Memo.xMemoAtr(xI).ShowFlg           ' MouseClick('X') のセット
-        Memo.PopClipbord()
+        Memo.PopClipboard()
 
         Dim i As Integer = xI
         ' Click also fires at the end of a drag, so mMove separates a drag from a real click.
@@ -140,7 +140,7 @@ Friend Class Form2
 
     Private Sub Label_DoubleClick(sender As Object, e As EventArgs) Handles Label.DoubleClick
         xDC = True
-        Memo.PushClipbord()
+        Memo.PushClipboard()
         ' A double-click on a checkbox only toggles the checkbox.
         If xCB Then Return                          ' チェックボックスクリックされた
         ' The first click of a double-click on a hidden memo opened it; this closes it again.
@@ -213,21 +213,21 @@ skip:
     End Sub
 
     Private Sub コピー_Click(sender As Object, e As EventArgs) Handles コピーMI.Click
-        Memo.CopyToClipbord(xI)
+        Memo.CopyToClipboard(xI)
     End Sub
 
     Private Sub コピー1_Click(sender As Object, e As EventArgs) Handles コピー1MI.Click
-        Memo.CopyToClipbord(xI, 1)
+        Memo.CopyToClipboard(xI, 1)
     End Sub
 
     Private Sub コピー2_Click(sender As Object, e As EventArgs) Handles コピー2MI.Click
-        Memo.CopyToClipbord(xI, 2)
+        Memo.CopyToClipboard(xI, 2)
     End Sub
 
     Private Sub コピー3_Click(sender As Object, e As EventArgs) Handles コピーLine.Click
         ' Uses the point of the last right-button press, which is where the context menu was
         ' opened.
-        Memo.CopyToClipbord(xI, mRPoint)
+        Memo.CopyToClipboard(xI, mRPoint)
     End Sub
 
     Private Sub 次のメモへ移動_Click(sender As Object, e As EventArgs) Handles 次のメモへMI.Click

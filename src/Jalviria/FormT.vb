@@ -491,14 +491,14 @@ Friend Class FormT
     'クリップボードにコピー
     Private Sub Label1_Click(sender As Object, e As EventArgs) Handles Label1.Click
 
-        PopClipbord()
+        PopClipboard()
 
     End Sub
 
     '設定画面表示、一時停止と再開
     Private Sub Label1_DoubleClick(sender As Object, e As EventArgs) Handles Label1.DoubleClick
 
-        PushClipbord()
+        PushClipboard()
         Label_DoubleClick()
 
     End Sub

@@ -107,19 +107,19 @@ Partial Friend Module Memo
         Return False
     End Function
 
-    Friend Sub CopyToClipbord(i As Integer)
+    Friend Sub CopyToClipboard(i As Integer)
         ClipText(xMemoAtr(i).Text)
     End Sub
 
     ''' <summary>
     ''' Copies the first n lines.
     ''' </summary>
-    Friend Sub CopyToClipbord(i As Integer, n As Integer)
+    Friend Sub CopyToClipboard(i As Integer, n As Integer)
         Dim lines() As String = xMemoAtr(i).Text.Split(New String() {vbCrLf}, StringSplitOptions.None)
         ClipText(String.Join(vbCrLf, lines, 0, Math.Min(n, lines.Length)))
     End Sub
 
-    Friend Sub CopyToClipbord(i As Integer, p As Point)
+    Friend Sub CopyToClipboard(i As Integer, p As Point)
         Dim n As Integer
         Dim lines() As String = LineAt(i, p, n)
         If n >= 0 Then ClipText(lines(n))

@@ -27,7 +27,7 @@ Partial Friend Module Memo
     Friend xDummy As Boolean
     Friend xAutoAdjustDisable As Boolean
     Friend xAdjustHiDef As Boolean
-    Private xClipBord As String
+    Private xClipboard As String
     Private Const GAPSPC As Integer = 8
 
     Private Declare Auto Function ExtractIconS Lib "shell32.dll" Alias "ExtractIconEx" (ByVal lpszFile As String, ByVal nIconIndex As Integer, ByVal phiconLarge As IntPtr, ByVal phiconSmall() As IntPtr, ByVal nIcons As UInteger) As UInteger

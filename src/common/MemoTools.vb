@@ -99,16 +99,16 @@ Partial Public Class DTM
     ''' A double-click on a label copies its text to the clipboard. Pop keeps the clipboard text on
     ''' the first click, and Push puts it back on the double-click.
     ''' </summary>
-    Friend Sub PopClipbord()
+    Friend Sub PopClipboard()
         Try
-            xClipBord = If(Clipboard.ContainsText(), Clipboard.GetText(), Nothing)
+            xClipboard = If(Clipboard.ContainsText(), Clipboard.GetText(), Nothing)
         Catch ex As Exception
-            xClipBord = Nothing
+            xClipboard = Nothing
         End Try
     End Sub
 
-    Friend Sub PushClipbord()
-        If xClipBord IsNot Nothing Then ClipText(xClipBord)
+    Friend Sub PushClipboard()
+        If xClipboard IsNot Nothing Then ClipText(xClipboard)
     End Sub
 
     Friend Sub MeasuringCheckbox()

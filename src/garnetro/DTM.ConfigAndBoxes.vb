@@ -247,7 +247,7 @@ Partial Public Class DTM
 
 #Region "--- Procedure of this program starting"
 
-    Private Sub Form1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub DTM_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Me.Visible = False
         ' Moving the form 15360 pixels up keeps it off-screen during start-up.
         Location = New Point(Location.X, Location.Y - 15360)

@@ -8,7 +8,7 @@ Namespace garnetro
 Partial Public Class DTM
     Inherits System.Windows.Forms.Form
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub DTM_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Me.NotifyIcon.Visible = False
         ' Moves the window 15360 pixels down while the load runs.

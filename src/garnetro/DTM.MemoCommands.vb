@@ -114,13 +114,13 @@ Partial Public Class DTM
     ''' <summary>
     ''' fmt copies the text as it is displayed, with the date and time tokens filled in.
     ''' </summary>
-    Friend Sub CopyToClipbord(i As Integer, fmt As Boolean)
+    Friend Sub CopyToClipboard(i As Integer, fmt As Boolean)
         Dim s As String = xMemoAtr(i).Text
         If fmt Then ExpandDT(s, False)
         ClipText(s)
     End Sub
 
-    Friend Sub CopyToClipbord(i As Integer, n As Integer, fmt As Boolean)
+    Friend Sub CopyToClipboard(i As Integer, n As Integer, fmt As Boolean)
         Dim s As String = xMemoAtr(i).Text
         If fmt Then ExpandDT(s, False)
         Dim lines() As String = s.Split(New String() {vbCrLf}, StringSplitOptions.None)
@@ -130,7 +130,7 @@ Partial Public Class DTM
     ''' <summary>
     ''' Copies the line under p, or with toEnd every line from it up to a line __END__.
     ''' </summary>
-    Friend Sub CopyToClipbord(i As Integer, p As Point, toEnd As Boolean)
+    Friend Sub CopyToClipboard(i As Integer, p As Point, toEnd As Boolean)
         Dim n As Integer
         Dim lines() As String = LineAt(i, p, n)
         If n < 0 Then Exit Sub

@@ -39,7 +39,7 @@ Partial Public Class DTM
 
     Private Const TABMAX As Integer = 128
 
-    Private ReadOnly DOCTYPE As Object = "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.01//EN"">" & vbCrLf & "<HTML>" & vbCrLf & "<HEAD>" & vbCrLf & "<META http-equiv=""X-UA-Compatible"" content=""IE=EmulateIE10"">"
+    Private ReadOnly DOCTYPE As String = "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.01//EN"">" & vbCrLf & "<HTML>" & vbCrLf & "<HEAD>" & vbCrLf & "<META http-equiv=""X-UA-Compatible"" content=""IE=EmulateIE10"">"
     Private ReadOnly xIV As Byte() = Encoding.GetEncoding(932).GetBytes("IV_PLACEHOLDER16")
     Private ReadOnly xSalt As Byte() = Encoding.UTF8.GetBytes("SALT_PLACEHOLDER")
     Private ReadOnly xZoom() As Integer = {20, 25, 30, 35, 40, 50, 60, 70, 80, 90, 100, 110, 120, 135, 150, 175, 200, 250, 300, 400, 500}

@@ -96,13 +96,13 @@ Partial Public Class DTM
     End Function
 
     Private Sub NavigateBody()
-        Dim html As Object =
+        Dim html As String =
             Me.DOCTYPE & "</HEAD>" & vbCrLf &
             "<BODY style=" & Chr(34) &
             " white-space:pre-wrap;" & Chr(34) & ">" &
             Me.TextBox.Text & "</BODY>" & vbCrLf & "</HTML>"
         NavigateSetting()
-        Me.Web.DocumentText = CStr(html)
+        Me.Web.DocumentText = html
     End Sub
 
     Private Sub NavigateWarning()

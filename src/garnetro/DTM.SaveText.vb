@@ -284,7 +284,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub NotifyIcon1_MouseClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon.MouseClick
+    Private Sub NotifyIcon_MouseClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon.MouseClick
         ' Waits one double-click interval while pumping messages. If a double click arrives
         ' meanwhile, its handler clears xNFIClick and the single-click action is dropped.
         If (e.Button And MouseButtons.Left) = MouseButtons.Left AndAlso xNFIClick = False Then
@@ -323,7 +323,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
+    Private Sub NotifyIcon_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
         If (e.Button And MouseButtons.Left) = MouseButtons.Left Then
             Me.Visible = True
             If Me.WindowState = FormWindowState.Minimized Then
@@ -335,7 +335,7 @@ Partial Public Class DTM
         xNFIClick = False
     End Sub
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub DTM_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' A user close only hides the window. Other close reasons, such as shutdown, go ahead
         ' without this handling.
         If (e.CloseReason = CloseReason.UserClosing) Then

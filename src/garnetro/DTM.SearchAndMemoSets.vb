@@ -136,7 +136,7 @@ Partial Public Class DTM
                     If Not Web.Visible Then
                         TargetFileDisplay() : WaitWWWComplete()
                     End If
-                    If SerchTargetFile(True) Then Exit Sub
+                    If SearchTargetFile(True) Then Exit Sub
                 End If
             Else
                 '対象が文字なら
@@ -145,7 +145,7 @@ Partial Public Class DTM
                     TargetFileDisplay() : xInSearch = False
                     Application.DoEvents()
                 End If
-                If SerchTargetFile(False) Then Exit Sub
+                If SearchTargetFile(False) Then Exit Sub
             End If
         End If
 
@@ -189,11 +189,11 @@ Partial Public Class DTM
                 Case Else
                     If Htm検索MI.Checked AndAlso (Ext = ".htm" OrElse Ext = ".html" OrElse Ext = ".mht" OrElse Ext = ".mhtml") Then
                         FileList.SelectedIndex = i : WaitWWWComplete()
-                        If SerchTargetFile(True) Then Exit Sub
+                        If SearchTargetFile(True) Then Exit Sub
                     ElseIf Ext <> ".mht" AndAlso Ext <> ".mhtml" Then
                         xInSearch = True
                         FileList.SelectedIndex = i : WaitForInterrupt(0) : xInSearch = False
-                        If SerchTargetFile(False) Then Exit Sub
+                        If SearchTargetFile(False) Then Exit Sub
                     End If
             End Select
             Application.DoEvents()
@@ -213,7 +213,7 @@ Partial Public Class DTM
     ''' Returns True when a match was shown or the pattern is invalid, which ends the whole search;
     ''' False moves on to the next file.
     ''' </summary>
-    Private Function SerchTargetFile(HtmlMode As Boolean) As Boolean
+    Private Function SearchTargetFile(HtmlMode As Boolean) As Boolean
         Dim Reg As Regex
         Dim sTarget As String
         Try

@@ -98,7 +98,7 @@ Partial Public Class DTM
                "寄付歓迎します。" & vbLf & "PayPay ID: sample-user までよろしくお願いします。"
     End Function
 
-    Private Sub TrackBar1_Scroll(sender As Object, e As EventArgs) Handles TrackBar.Scroll
+    Private Sub TrackBar_Scroll(sender As Object, e As EventArgs) Handles TrackBar.Scroll
         Try
             ' Errors from the browser control are swallowed.
             Web.ActiveXInstance.ExecWB(63, 1, xZoom(TrackBar.Value), 0)
@@ -166,7 +166,7 @@ Partial Public Class DTM
         Dim spStr() = FontTxt.Split(",")
         Dim remStr = System.Text.RegularExpressions.Regex.Replace(FontTxt, spStr(0) & "," & spStr(1), "")
         Dim nowFont = CDec(System.Text.RegularExpressions.Regex.Replace(spStr(1), "[^\d\.]", ""))
-        Dim stepPt = CDec(0.75)
+        Dim stepPt = 0.75D
         If e.Button = MouseButtons.Left Then
             If up Then
                 ' At 24pt: 0.75 * (24 \ 12 + 1) = 2.25pt. Below 12pt the step is 0.75pt.
@@ -276,7 +276,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub TextBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox.KeyDown
+    Private Sub TextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox.KeyDown
         If e.KeyCode = Keys.OemQuotes AndAlso (e.Modifiers And Keys.Control) = Keys.Control Then
             TextBox.SelectedText = "☐"
             ' Marks the note as changed so the inserted box is kept.
@@ -284,7 +284,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub TextBox1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragEnter
+    Private Sub TextBox_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             'ドラッグ中のファイルやディレクトリの取得
             e.Effect = DragDropEffects.Copy
@@ -293,7 +293,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub TextBox1_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragDrop
+    Private Sub TextBox_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TextBox.DragDrop
         Dim fileName() = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
 
         Dim smtFlg As Boolean
@@ -572,7 +572,7 @@ Partial Public Class DTM
     End Sub
 
     Private Sub HELP_Click(sender As Object, e As EventArgs) Handles HELPMI.Click
-        Dim std = New z With {.bj =
+        Dim help = New HelpMessage With {.Text =
             "《付箋紙》" & vbCrLf &
             "　行頭に書かれた☐(CTRL+^で入力)は☑できます。" & vbCrLf &
             "　編集画面にファイルをDropするとリンク(file://)が作成されます。" & vbCrLf &
@@ -611,7 +611,7 @@ Partial Public Class DTM
             "　MACアドレスを記述するとWakeOnLan機器を起動します。" & vbCrLf &
             "　ブロードキャストアドレスは , で区切り記述します。" & vbCrLf &
             "　　LanHDD,00:11:AB:BA:AC:DC,192.168.0.255"}
-        Task.Run(AddressOf std.bk)
+        Task.Run(AddressOf help.Show)
     End Sub
 End Class
 End Namespace

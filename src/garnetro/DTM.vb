@@ -19,7 +19,7 @@ Partial Public Class DTM
 
     Private xSortMax As Integer
     Private xStopAlign As Boolean
-    Private xClipBord As String
+    Private xClipboard As String
     Private xReColor As ReColor
     Private xFont As FontAtr
     Private xIcon As TsmiIcon

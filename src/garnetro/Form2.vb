@@ -78,7 +78,7 @@ Friend Class Form2
         ' fold or unfold it before DoubleClick runs.
         xDC = False
         xShow = DTM.xMemoAtr(xI).ShowFlg
-        DTM.PopClipbord()
+        DTM.PopClipboard()
         Dim i As Integer = xI
         If mMove Then
             'ボタンのドラッグなら移動を記憶
@@ -128,7 +128,7 @@ Friend Class Form2
     End Sub
     Private Sub Label_DoubleClick(sender As Object, e As EventArgs) Handles Label.DoubleClick
         xDC = True
-        DTM.PushClipbord()
+        DTM.PushClipboard()
         If Not xCB Then
             ' If the note was folded before the first click, that click unfolded it, so it is
             ' folded again here.
@@ -192,25 +192,25 @@ Friend Class Form2
     End Sub
 
     Private Sub コピー_Click(sender As Object, e As EventArgs) Handles コピーMI.Click
-        DTM.CopyToClipbord(xI, False)
+        DTM.CopyToClipboard(xI, False)
         SendKeys.Send("%")
     End Sub
     Private Sub 書式付コピー_Click(sender As Object, e As EventArgs) Handles 書式付コピーMI.Click
-        DTM.CopyToClipbord(xI, True)
+        DTM.CopyToClipboard(xI, True)
     End Sub
     Private Sub コピー1_Click(sender As Object, e As EventArgs) Handles コピー1MI.Click, コピー2MI.Click, コピー3MI.Click
         Dim i As Integer
         ' The digit is the fourth character of the item name, e.g. "コピー2MI" gives 2; renaming
         ' these items breaks the parse.
         i = Integer.Parse(CType(sender, ToolStripMenuItem).Name.Chars(3))
-        DTM.CopyToClipbord(xI, i, False)
+        DTM.CopyToClipboard(xI, i, False)
     End Sub
 
     Private Sub コピー行_Click(sender As Object, e As EventArgs) Handles コピー行MI.Click
-        DTM.CopyToClipbord(xI, mRPoint, False)
+        DTM.CopyToClipboard(xI, mRPoint, False)
     End Sub
     Private Sub コピー以降_Click(sender As Object, e As EventArgs) Handles コピー以降MI.Click
-        DTM.CopyToClipbord(xI, mRPoint, True)
+        DTM.CopyToClipboard(xI, mRPoint, True)
     End Sub
 
     Private Sub 次のメモへ移動_Click(sender As Object, e As EventArgs) Handles 次のメモへMI.Click

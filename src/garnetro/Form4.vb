@@ -17,7 +17,7 @@ Friend Class Form4
         If DTM.鍵保持MI.Checked Then CB鍵.Checked = True
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox.CheckedChanged
+    Private Sub CheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox.CheckedChanged
         If CheckBox.Checked = True Then
             TextBox.PasswordChar = ChrW(0)
         Else
@@ -49,7 +49,7 @@ Friend Class Form4
         Me.Close()
     End Sub
 
-    Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox.KeyPress
+    Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox.KeyPress
         ' Enter does what OK does.
         If e.KeyChar = vbCr Then
             e.Handled = True

@@ -60,16 +60,16 @@ Friend Class FormL
         End If
         ChangeColor()
     End Sub
-    Private Sub Label1_MouseDown(sender As Object, e As MouseEventArgs) Handles Label.MouseDown
+    Private Sub Label_MouseDown(sender As Object, e As MouseEventArgs) Handles Label.MouseDown
         MouseDownEvent(e)
     End Sub
-    Private Sub Label1_MouseMove(sender As Object, e As MouseEventArgs) Handles Label.MouseMove
+    Private Sub Label_MouseMove(sender As Object, e As MouseEventArgs) Handles Label.MouseMove
         MouseMoveEvent(e)
     End Sub
-    Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PicBox.MouseDown
+    Private Sub PicBox_MouseDown(sender As Object, e As MouseEventArgs) Handles PicBox.MouseDown
         MouseDownEvent(e)
     End Sub
-    Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PicBox.MouseMove
+    Private Sub PicBox_MouseMove(sender As Object, e As MouseEventArgs) Handles PicBox.MouseMove
         MouseMoveEvent(e)
     End Sub
     ''' <summary>

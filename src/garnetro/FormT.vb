@@ -33,7 +33,7 @@ Friend Class FormT
     Public Declare Auto Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
 
     'シャミメモ起動時meg
-    Private Shared ReadOnly x起動msg As Object = "時間指定でのみ利用できます。" & vbCrLf &
+    Private Shared ReadOnly x起動msg As String = "時間指定でのみ利用できます。" & vbCrLf &
                          "スリープまたは休止でご利用ください。" & vbCrLf &
                          "電源管理詳細の『スリープ解除タイマーの許可』が有効になっている必要があります。"
 
@@ -323,7 +323,7 @@ Friend Class FormT
 
     End Sub
 
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer.Tick
+    Private Sub Timer_Tick(sender As Object, e As EventArgs) Handles Timer.Tick
         ' Ticks are lost while the PC sleeps, so the first tick after waking resyncs the count.
         If xTResume Then
             If xTimeMode Then
@@ -480,11 +480,11 @@ Friend Class FormT
     End Sub
 
     Private Sub Label1_Click(sender As Object, e As EventArgs) Handles Label1.Click
-        DTM.PopClipbord()
+        DTM.PopClipboard()
     End Sub
 
     Private Sub Label1_DoubleClick(sender As Object, e As EventArgs) Handles Label1.DoubleClick
-        DTM.PushClipbord()
+        DTM.PushClipboard()
         Label_DoubleClick()
     End Sub
 

@@ -24,13 +24,13 @@ Friend Class WakeTarget
 End Class
 
 ''' <summary>
-''' The short help text; bk shows it.
+''' The short help text; Show shows it.
 ''' </summary>
-Friend Class z
-    Friend bj As String
+Friend Class HelpMessage
+    Friend Text As String
 
-    Friend Sub bk()
-        MessageBox.Show(bj.Replace(vbCr, ""), "❓簡易HELP", MessageBoxButtons.OK)
+    Friend Sub Show()
+        MessageBox.Show(Text.Replace(vbCr, ""), "❓簡易HELP", MessageBoxButtons.OK)
     End Sub
 End Class
 End Namespace

@@ -159,11 +159,11 @@ Public Class MemoTests
     <Fact>
     Public Sub CopyFromALineStopsAtEnd()
         Dim i As Integer = NewMemo("a" & vbCrLf & "b" & vbCrLf & "c" & vbCrLf & "__END__" & vbCrLf & "d")
-        Dtm.CopyToClipbord(i, OnLine(1), True)
+        Dtm.CopyToClipboard(i, OnLine(1), True)
         Assert.Equal("b" & vbCrLf & "c", Clipboard.GetText())
-        Dtm.CopyToClipbord(i, OnLine(4), False)
+        Dtm.CopyToClipboard(i, OnLine(4), False)
         Assert.Equal("d", Clipboard.GetText())
-        Dtm.CopyToClipbord(i, 2, False)
+        Dtm.CopyToClipboard(i, 2, False)
         Assert.Equal("a" & vbCrLf & "b", Clipboard.GetText())
     End Sub
 
@@ -281,7 +281,7 @@ Public Class MemoTests
             f.Show()
             f.TextBox.Text = "secret"
             f.CB鍵.Checked = True
-            GetType(Form4).GetMethod("TextBox1_KeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f.TextBox, New KeyPressEventArgs(vbCr)})
+            GetType(Form4).GetMethod("TextBox_KeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f.TextBox, New KeyPressEventArgs(vbCr)})
         End Using
         Assert.True(Dtm.鍵保持MI.Checked)
     End Sub
