@@ -105,7 +105,7 @@ Partial Public Class DTM
                 'TABのサイズ(3文字相当)
                 If d.Count > 3 Then
                     xBoxIni.Tab = Integer.Parse(d(3))
-                    If xBoxIni.Tab < 1 OrElse xBoxIni.Tab > TABMAX Then xBoxIni.Tab = 32
+                    If xBoxIni.Tab < TABMIN OrElse xBoxIni.Tab > TABMAX Then xBoxIni.Tab = 32
                     ' Nud_TAB shows the tab stop divided by 4, e.g. 32 shows 8.00 and 1 shows
                     ' 0.25. Its Minimum and Maximum are set at the start of loading so this value
                     ' fits.
@@ -258,7 +258,7 @@ Partial Public Class DTM
                             xBox(i).Tab = xBoxIni.Tab
                         Else
                             xBox(i).Tab = Integer.Parse(d(3))
-                            If xBox(i).Tab < 1 OrElse xBox(i).Tab > TABMAX Then xBox(i).Tab = xBoxIni.Tab
+                            If xBox(i).Tab < TABMIN OrElse xBox(i).Tab > TABMAX Then xBox(i).Tab = xBoxIni.Tab
                         End If
                     End If
 

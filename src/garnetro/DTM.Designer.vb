@@ -171,7 +171,7 @@ Partial Class DTM
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.TextBox.BackColor = System.Drawing.Color.Ivory
-        Me.TextBox.Font = New System.Drawing.Font("メイリオ", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.TextBox.Font = New System.Drawing.Font("メイリオ", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TextBox.ForeColor = System.Drawing.SystemColors.WindowText
         Me.TextBox.Location = New System.Drawing.Point(210, 85)
         Me.TextBox.Margin = New System.Windows.Forms.Padding(0)
@@ -188,7 +188,7 @@ Partial Class DTM
         Me.TextFN.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.TextFN.BackColor = System.Drawing.Color.OldLace
-        Me.TextFN.Font = New System.Drawing.Font("Meiryo UI", 10.5!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.TextFN.Font = New System.Drawing.Font("Meiryo UI", 10.5!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TextFN.Location = New System.Drawing.Point(210, 63)
         Me.TextFN.Margin = New System.Windows.Forms.Padding(0)
         Me.TextFN.Name = "TextFN"
@@ -199,7 +199,7 @@ Partial Class DTM
         'Bt_New
         '
         Me.Bt_New.BackColor = System.Drawing.Color.MintCream
-        Me.Bt_New.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_New.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_New.Location = New System.Drawing.Point(0, 36)
         Me.Bt_New.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_New.Name = "Bt_New"
@@ -211,7 +211,7 @@ Partial Class DTM
         'Bt_Htm
         '
         Me.Bt_Htm.BackColor = System.Drawing.Color.LightYellow
-        Me.Bt_Htm.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_Htm.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_Htm.Location = New System.Drawing.Point(480, 36)
         Me.Bt_Htm.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_Htm.Name = "Bt_Htm"
@@ -249,7 +249,7 @@ Partial Class DTM
         'Bt_SJIS
         '
         Me.Bt_SJIS.BackColor = System.Drawing.Color.LightYellow
-        Me.Bt_SJIS.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_SJIS.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_SJIS.Location = New System.Drawing.Point(360, 36)
         Me.Bt_SJIS.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_SJIS.Name = "Bt_SJIS"
@@ -1000,7 +1000,7 @@ Partial Class DTM
         '
         Me.Bt_設定.BackColor = System.Drawing.Color.Azure
         Me.Bt_設定.ContextMenuStrip = Me.Menu3
-        Me.Bt_設定.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_設定.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_設定.Location = New System.Drawing.Point(960, 36)
         Me.Bt_設定.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_設定.Name = "Bt_設定"
@@ -1012,7 +1012,7 @@ Partial Class DTM
         'Bt_Save
         '
         Me.Bt_Save.BackColor = System.Drawing.Color.FromArgb(CType(CType(150, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(220, Byte), Integer))
-        Me.Bt_Save.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_Save.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_Save.Location = New System.Drawing.Point(600, 36)
         Me.Bt_Save.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_Save.Name = "Bt_Save"
@@ -1025,7 +1025,7 @@ Partial Class DTM
         'Bt_DEL
         '
         Me.Bt_DEL.BackColor = System.Drawing.Color.DodgerBlue
-        Me.Bt_DEL.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_DEL.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_DEL.ForeColor = System.Drawing.Color.White
         Me.Bt_DEL.Location = New System.Drawing.Point(120, 36)
         Me.Bt_DEL.Margin = New System.Windows.Forms.Padding(0)
@@ -1049,7 +1049,7 @@ Partial Class DTM
         'Bt_RO
         '
         Me.Bt_RO.BackColor = System.Drawing.Color.LightCyan
-        Me.Bt_RO.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_RO.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_RO.Location = New System.Drawing.Point(540, 36)
         Me.Bt_RO.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_RO.Name = "Bt_RO"
@@ -1061,7 +1061,7 @@ Partial Class DTM
         'Bt_Sort
         '
         Me.Bt_Sort.BackColor = System.Drawing.Color.MintCream
-        Me.Bt_Sort.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_Sort.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_Sort.Location = New System.Drawing.Point(60, 36)
         Me.Bt_Sort.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_Sort.Name = "Bt_Sort"
@@ -1084,7 +1084,7 @@ Partial Class DTM
         'Bt_EUC
         '
         Me.Bt_EUC.BackColor = System.Drawing.Color.LightYellow
-        Me.Bt_EUC.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_EUC.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_EUC.Location = New System.Drawing.Point(420, 36)
         Me.Bt_EUC.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_EUC.Name = "Bt_EUC"
@@ -1143,7 +1143,7 @@ Partial Class DTM
         '
         Me.Bt_Next.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Bt_Next.BackColor = System.Drawing.Color.Snow
-        Me.Bt_Next.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_Next.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_Next.Location = New System.Drawing.Point(720, 36)
         Me.Bt_Next.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_Next.Name = "Bt_Next"
@@ -1155,7 +1155,7 @@ Partial Class DTM
         'Bt_JIS
         '
         Me.Bt_JIS.BackColor = System.Drawing.Color.LightYellow
-        Me.Bt_JIS.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_JIS.Font = New System.Drawing.Font("Meiryo UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_JIS.Location = New System.Drawing.Point(300, 36)
         Me.Bt_JIS.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_JIS.Name = "Bt_JIS"
@@ -1168,7 +1168,7 @@ Partial Class DTM
         '
         Me.Bt_Prev.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Bt_Prev.BackColor = System.Drawing.Color.Snow
-        Me.Bt_Prev.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_Prev.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_Prev.Location = New System.Drawing.Point(660, 36)
         Me.Bt_Prev.Margin = New System.Windows.Forms.Padding(0)
         Me.Bt_Prev.Name = "Bt_Prev"
@@ -1198,7 +1198,7 @@ Partial Class DTM
         '
         Me.FitCheck.Checked = True
         Me.FitCheck.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.FitCheck.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.FitCheck.Font = New System.Drawing.Font("Meiryo UI", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.FitCheck.Location = New System.Drawing.Point(720, 36)
         Me.FitCheck.Margin = New System.Windows.Forms.Padding(0)
         Me.FitCheck.Name = "FitCheck"
@@ -1212,7 +1212,7 @@ Partial Class DTM
         'Bt_ぁ
         '
         Me.Bt_ぁ.BackColor = System.Drawing.Color.Azure
-        Me.Bt_ぁ.Font = New System.Drawing.Font("游明朝 Demibold", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_ぁ.Font = New System.Drawing.Font("游明朝 Demibold", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_ぁ.ForeColor = System.Drawing.Color.Black
         Me.Bt_ぁ.Location = New System.Drawing.Point(1020, 36)
         Me.Bt_ぁ.Margin = New System.Windows.Forms.Padding(0)
@@ -1225,7 +1225,7 @@ Partial Class DTM
         'Bt_あ
         '
         Me.Bt_あ.BackColor = System.Drawing.Color.Azure
-        Me.Bt_あ.Font = New System.Drawing.Font("游明朝 Demibold", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Bt_あ.Font = New System.Drawing.Font("游明朝 Demibold", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Bt_あ.ForeColor = System.Drawing.Color.Black
         Me.Bt_あ.Location = New System.Drawing.Point(1050, 36)
         Me.Bt_あ.Margin = New System.Windows.Forms.Padding(0)
@@ -1288,7 +1288,7 @@ Partial Class DTM
         Me.Controls.Add(Me.Bt_Next)
         Me.Controls.Add(Me.Bt_Prev)
         Me.Controls.Add(Me.NumTAB)
-        Me.Font = New System.Drawing.Font("Meiryo UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(TABMAX, Byte))
+        Me.Font = New System.Drawing.Font("Meiryo UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.Name = "DTM"

@@ -172,7 +172,7 @@ Partial Public Class DTM
                 Me.FileList.BackColor = Me.xBoxIni.BgColor
 
                 Me.xBoxIni.Tab = Integer.Parse(s(3))
-                If Me.xBoxIni.Tab < 1 OrElse Me.xBoxIni.Tab > TABMAX Then
+                If Me.xBoxIni.Tab < TABMIN OrElse Me.xBoxIni.Tab > TABMAX Then
                     Me.xBoxIni.Tab = 32
                 End If
                 ' Tab is kept in dialog units, and the spinner shows a quarter of that. For
@@ -335,7 +335,7 @@ Partial Public Class DTM
                             Me.xBox(i).Tab = Me.xBoxIni.Tab
                         Else
                             Me.xBox(i).Tab = Integer.Parse(s(3))
-                            If Me.xBox(i).Tab < 1 OrElse Me.xBox(i).Tab > TABMAX Then
+                            If Me.xBox(i).Tab < TABMIN OrElse Me.xBox(i).Tab > TABMAX Then
                                 Me.xBox(i).Tab = Me.xBoxIni.Tab
                             End If
                         End If

@@ -434,7 +434,7 @@ Partial Public Class DTM
                 Sleep抑制MI.CheckState = CheckState.Unchecked
             ' Unchecked and Indeterminate, the state after an abort, both start the feature again.
             Case Else
-                x_SendInput(0).mi.dwFlags = 1
+                x_SendInput(0).mi.dwFlags = MOUSEEVENTF_MOVED
                 xAS_x0 = System.Windows.Forms.Cursor.Position.X
                 ' Three Shift presses go out before the first Ctrl.
                 xAS_n = 3
