@@ -168,7 +168,7 @@ Partial Public Class DTM
 
             If Crypt Then   '暗号化状態が変わったので書き直す
                 Threading.Thread.Sleep(250)
-                SaveText0()
+                SaveTextKeepTime()
             End If
 
             ' The index is taken before the list is rebuilt. Reselection is then by the new name,
@@ -468,7 +468,7 @@ Partial Public Class DTM
 
                     'タグに残ったcontentEditable=false属性を取り除いて保存する
                     TextBox.Text = System.Text.RegularExpressions.Regex.Replace(htmlall, " contentEditable=false>", ">", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    SaveText0()
+                    SaveTextKeepTime()
 
                 End If
                 ' The mode flips only after the save, while xReadOnly is still False.
@@ -733,7 +733,7 @@ Partial Public Class DTM
         End If
 
         If Not b Then
-            FileExecute0(xRun(i))
+            FileExecuteCommandLine(xRun(i))
         End If
     End Sub
 

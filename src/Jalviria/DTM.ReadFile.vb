@@ -683,7 +683,7 @@ Partial Public Class DTM
                 End Select
             End If
             If bc = True Then
-                Call SaveText0()
+                Call SaveTextKeepTime()
             End If
         End If
         CheckFileNameChanged()
@@ -692,7 +692,7 @@ Partial Public Class DTM
     ''' <summary>
     ''' ファイルの保存 （編集時刻を保存）
     ''' </summary>
-    Private Sub SaveText0()
+    Private Sub SaveTextKeepTime()
         Try
             ' The saved file keeps its previous last-write time. Only IOException is caught; the
             ' text then goes to the clipboard.

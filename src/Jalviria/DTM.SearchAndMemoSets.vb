@@ -207,7 +207,7 @@ Partial Public Class DTM
 
     Private Sub 新規メモ作成_Click(sender As Object, e As EventArgs) Handles 新規メモMI.Click
         Memo.NewStick()
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
     End Sub
 
     Private Sub Btn_Left_Click(sender As Object, e As EventArgs) Handles Bt_Left.Click
@@ -762,7 +762,7 @@ ListSearch:
 
         ' xAdjustHiDef is on only for this one alignment after a set is read.
         Memo.xAdjustHiDef = True
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
         Memo.xAdjustHiDef = False
         メモ非表示MI.Checked = False
 
@@ -799,7 +799,7 @@ ListSearch:
         If Memo.xAutoAdjustDisable Then
             Memo.xAutoAdjustDisable = False
             整列停止MI.Checked = False
-            Memo.Align0(Me, False)
+            Memo.AlignOnMemoScreen(Me, False)
         Else
             Memo.xAutoAdjustDisable = True
             整列停止MI.Checked = True

@@ -37,7 +37,7 @@ Partial Public Class DTM
                 上限3.Checked = True
         End Select
         Memo.xMemo.MarginT = v
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
     End Sub
     Private Sub SetMarginB(v As Integer)
         下限0.Checked = False
@@ -55,7 +55,7 @@ Partial Public Class DTM
                 下限3.Checked = True
         End Select
         Memo.xMemo.MarginB = v
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
     End Sub
 
     Private Sub TAB_Click(sender As Object, e As EventArgs) Handles TAB2.Click, TAB4.Click, TAB6.Click, TAB8.Click

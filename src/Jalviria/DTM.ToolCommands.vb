@@ -61,7 +61,7 @@ Partial Public Class DTM
 
         Memo.ReMake()
         Memo.xAdjustHiDef = True
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
         Memo.xAdjustHiDef = False
         Memo.MeasuringCheckbox()
         If メモ非表示MI.Checked Then
@@ -173,7 +173,7 @@ Partial Public Class DTM
         Memo.xReColor.AddHur = 7.0F + ss * 0.57F
 
         Memo.xReColor.Bright = 175.0F + (tDateTime.Second Mod 10) * 4.53125F
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
         Memo.xReColor.Used = False
     End Sub
     Private Sub FitCheck_CheckedChanged(sender As Object, e As EventArgs) Handles FitCheck.CheckedChanged
@@ -336,7 +336,7 @@ Partial Public Class DTM
             If m <> "" Then Memo.FileExecute(m) : Return
             Dim r2 As New Regex("(?<=file://).+(?=$)")
             m = r2.Match(s.TrimEnd()).ToString
-            If m <> "" Then Memo.FileExecute0(m)
+            If m <> "" Then Memo.FileExecuteCommandLine(m)
             Dim r3 As New Regex("(?<=Box://).+(?=$)")
             m = r3.Match(s.TrimEnd()).ToString
             If m <> "" Then DTM_Display(m)
@@ -547,7 +547,7 @@ CM0:
         For i As Integer = 0 To Memo.xMemo.Max - 1
             Memo.LabelDraw(i)
         Next
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
     End Sub
     Private Sub 上限MI_Click(sender As Object, e As EventArgs) Handles 上限0.Click, 上限1.Click, 上限2.Click, 上限3.Click
         Dim m As ToolStripMenuItem = sender

@@ -115,7 +115,7 @@ Friend Class Form2
                     ' An opaque image memo that is not at its minimum width is realigned; this
                     ' runs before the opacity toggle below.
                     If Memo.xMemoAtr(xI).ImgFlg AndAlso Memo.xMemoAtr(xI).Adjust AndAlso Me.Opacity = 1 AndAlso Me.Width <> Memo.xMemo.WdMinA Then
-                        Memo.Align0(Me, False)
+                        Memo.AlignOnMemoScreen(Me, False)
                     End If
                     ' 透過設定していたら
                     If Memo.xTransparency.Used Then
@@ -177,7 +177,7 @@ skip:
     ' メニューの処理
     Private Sub 新規メモ_Click(sender As Object, e As EventArgs) Handles メモ新規MI.Click
         Memo.NewStick()
-        Memo.Align0(Me, False)
+        Memo.AlignOnMemoScreen(Me, False)
     End Sub
 
     Private Sub メモ編集_Click(sender As Object, e As EventArgs) Handles メモ編集MI.Click
@@ -262,7 +262,7 @@ skip:
     Private Sub 整列停止_Click(sender As Object, e As EventArgs) Handles 整列停止MI.Click
         ' CheckOnClick has already flipped Checked, so this realigns only when aligning is
         ' switched back on.
-        If Not 整列停止MI.Checked Then Memo.Align0(Me, False)
+        If Not 整列停止MI.Checked Then Memo.AlignOnMemoScreen(Me, False)
     End Sub
 
     Private Sub Label_DragEnter(sender As Object, e As DragEventArgs) Handles Label.DragEnter

@@ -89,7 +89,7 @@ Friend Class Form3
             Dim p As Point = PointToScreen(TextBox.Location)
             xMemoAtr(i).Locate = New Point(p.X + 3, p.Y + 2)
         End If
-        Align0(Me, False)
+        AlignOnMemoScreen(Me, False)
         ' Set before Close so that FormClosed saves instead of discarding.
         xOK = True
         Close()

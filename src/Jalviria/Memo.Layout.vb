@@ -311,7 +311,7 @@ Partial Friend Module Memo
                     End If
                 End If
             Next i
-            Sort2y(arrayI, maxX)
+            SortByY(arrayI, maxX)
         Loop
         Return xSortMax
     End Function
@@ -355,44 +355,44 @@ Partial Friend Module Memo
                     End If
                 End If
             Next
-            Sort2y(arrayI, maxX)
+            SortByY(arrayI, maxX)
         Loop
         Return xSortMax
     End Function
-    Private Sub Sort2y(arrayI() As Integer, max As Integer)
+    Private Sub SortByY(arrayI() As Integer, max As Integer)
         Dim Lx(), i As Integer
         ReDim Lx(max)
         For i = 0 To max - 1
             Lx(i) = xMemoAtr(arrayI(i)).Locate.Y
         Next i
-        Sort0(arrayI, max, Lx)
+        SortAndAppend(arrayI, max, Lx)
     End Sub
-    Private Sub Sort2x(arrayI() As Integer, max As Integer)
+    Private Sub SortByX(arrayI() As Integer, max As Integer)
         Dim Lx(), i As Integer
         ReDim Lx(max)
         For i = 0 To max - 1
             Lx(i) = xMemoAtr(arrayI(i)).Locate.X
         Next i
-        Sort0(arrayI, max, Lx)
+        SortAndAppend(arrayI, max, Lx)
     End Sub
-    Private Sub Sort0(aI() As Integer, max As Integer, Lx() As Integer)
+    Private Sub SortAndAppend(aI() As Integer, max As Integer, Lx() As Integer)
         Dim i, j, K As Integer
-            For K = 0 To max - 2
-                j = Lx(K)
-                i = K
-                For h As Integer = K + 1 To max - 1
-                    If Lx(h) < j Then
-                        j = Lx(h)
-                        i = h
-                    End If
-                Next h
-                    j = Lx(K)
-                    Lx(K) = Lx(i)
-                    Lx(i) = j
-                    j = aI(K)
-                    aI(K) = aI(i)
-                    aI(i) = j
-            Next K
+        For K = 0 To max - 2
+            j = Lx(K)
+            i = K
+            For h As Integer = K + 1 To max - 1
+                If Lx(h) < j Then
+                    j = Lx(h)
+                    i = h
+                End If
+            Next h
+            j = Lx(K)
+            Lx(K) = Lx(i)
+            Lx(i) = j
+            j = aI(K)
+            aI(K) = aI(i)
+            aI(i) = j
+        Next K
         For i = 0 To max - 1
             xSortI(xSortMax) = aI(i)
             xSortMax += 1
@@ -427,7 +427,7 @@ Partial Friend Module Memo
                 End If
             End If
         Next
-        Sort2y(arrayI, max)
+        SortByY(arrayI, max)
         leftX = xMemoAtr(x).Locate.X '開始位置
         rightX = xMemoAtr(x).Locate.Y
         If xMemoAtr(x).Adjust = True Then
@@ -469,7 +469,7 @@ Partial Friend Module Memo
                 End If
             End If
         Next
-        Sort2x(arrayI, max)
+        SortByX(arrayI, max)
         leftX = xMemoAtr(x).Locate.X '開始位置
         rightX = xMemoAtr(x).Locate.Y
         If xMemoAtr(x).Adjust = True Then

@@ -414,7 +414,7 @@ Partial Friend Module Memo
     ''' <summary>
     ''' Aligns on the screen of the first aligned memo, or of f when there is none.
     ''' </summary>
-    Friend Sub Align0(f As Form, forced As Boolean)
+    Friend Sub AlignOnMemoScreen(f As Form, forced As Boolean)
         For i As Integer = 0 To xMemo.Max - 1
             If xMemoAtr(i).Adjust Then
                 f = xMemoForm(i)

@@ -82,7 +82,7 @@ Partial Public Class DTM
     ''' A command line: a program up to ".exe " runs with the rest as its arguments; anything else
     ''' (a document, folder or address) is opened as it is.
     ''' </summary>
-    Friend Function FileExecute0(cmd As String) As Boolean
+    Friend Function FileExecuteCommandLine(cmd As String) As Boolean
         Dim j As Integer = cmd.IndexOf(".exe ", StringComparison.OrdinalIgnoreCase)
         If j < 0 Then Return FileExecute(cmd)
         Return FileExecute(cmd.Substring(0, j + 4), cmd.Substring(j + 5))
@@ -175,7 +175,7 @@ Partial Public Class DTM
     ''' </summary>
     Private Sub AlignAndSave()
 #If JALVIRIA Then
-        Align0(DTM, False)
+        AlignOnMemoScreen(DTM, False)
 #Else
         Align(Me)
 #End If

@@ -51,7 +51,7 @@ Partial Public Class DTM
             ' An encrypted target, or a ".🔐" extension, replaces the encoding name in the prompt.
             If xTarget.Crypt OrElse xTarget.Extension = ".🔐" Then q = "暗号化して"
             If MessageBox.Show(q & "保存しますか", "変更を保存", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
-                SaveText0()
+                SaveTextKeepTime()
             End If
         End If
 
@@ -291,7 +291,7 @@ Partial Public Class DTM
         ' Only entries containing a six-pair colon pattern are tried as magic packets. If
         ' SendMagicPacket returns False, the entry is executed as a file.
         If System.Text.RegularExpressions.Regex.Match(xRun(n), "..:..:..:..:..:..").Success Then wl = SendMagicPacket(n)
-        If Not wl Then FileExecute0(xRun(n))
+        If Not wl Then FileExecuteCommandLine(xRun(n))
     End Sub
 
     Private Sub SubDirMI_DropDownOpening(sender As Object, e As EventArgs) Handles サブフォルダMI.DropDownOpening
@@ -451,7 +451,7 @@ Partial Public Class DTM
         cli.Dispose()
 
         ' True is returned even when sending failed, so a parsed MAC is never handed to
-        ' FileExecute0.
+        ' FileExecuteCommandLine.
         Return True
 
     End Function

@@ -105,7 +105,7 @@ Partial Public Class DTM
         Dim m As String = Regex.Match(s, "(http|https|ftp)://.+?(?=\s|$)").ToString
         If m <> "" Then Return FileExecute(m)
         m = Regex.Match(s.TrimEnd(), "(?<=file://).+(?=$)").ToString
-        If m <> "" Then Return FileExecute0(m)
+        If m <> "" Then Return FileExecuteCommandLine(m)
         m = Regex.Match(s.TrimEnd(), "(?<=Box://).+(?=$)").ToString
         If m <> "" Then Return DTM_Display(m)
         Return False

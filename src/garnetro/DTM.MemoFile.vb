@@ -395,7 +395,7 @@ Partial Public Class DTM
                     InitImage(i)
                     If a.Count > 9 Then
                         ' An empty or "0" zoom means no image path line follows. This matches
-                        ' MemoSave1, which writes ImgFile only when Zoom > 0.
+                        ' MemoSaveRecord, which writes ImgFile only when Zoom > 0.
                         If a(9) <> "" AndAlso a(9) <> "0" Then
                             GetImage(i, sr.ReadLine.Replace(vbCrLf, ""), Single.Parse(a(9)))
                         End If
@@ -406,7 +406,7 @@ Partial Public Class DTM
 
                     xMemoAtr(i).ShowFlg = False
                     xMemoAtr(i).TopMost = xMemoAtr(i).TopS
-                    ' This undoes MemoSave1's escaping in reverse order, so the two must be
+                    ' This undoes MemoSaveRecord's escaping in reverse order, so the two must be
                     ' changed together.
                     bf = sr.ReadLine.Replace(vbCrLf, "")
                     bf = bf.Replace("\r\n", vbCrLf)
@@ -539,7 +539,7 @@ Partial Public Class DTM
                 bf += xMemoAtr(i).Locate.X + wd & "," & xMemoAtr(i).Locate.Y & ","
             End If
 
-            bf += MemoSave1(i)
+            bf += MemoSaveRecord(i)
         Next
 
         Dim FileName As String = GetFileName()
@@ -589,7 +589,7 @@ Partial Public Class DTM
         MemoSave = OK
     End Function
 
-    Friend Function MemoSave1(i As Integer) As String
+    Friend Function MemoSaveRecord(i As Integer) As String
         Dim bf As String
         ' After X and Y, the fields are read back as indexes 2 to 11: R, G, B, Adjust, Hide, TopS,
         ' CreateTime, Zoom, Opacity, Sort.
@@ -601,7 +601,7 @@ Partial Public Class DTM
         tx = tx.Replace("\", "\\")
         tx = tx.Replace(vbCrLf, "\r\n")
         bf += vbCrLf & tx & vbCrLf
-        MemoSave1 = bf
+        MemoSaveRecord = bf
     End Function
 
     Private Sub ExpandMemo(ByVal i As Integer)
@@ -639,7 +639,7 @@ Partial Public Class DTM
         ' The record uses the same layout as MemoSave, and appending it works because MemoRead
         ' counts records instead of trusting the stored count.
         Dim wd As Integer = If(Not xMemoAtr(i).Adjust, 0, If(xMemoAtr(i).ImgFlg, xMemo.WdMinA, xMemoForm(i).Width))
-        Dim v As String = xMemoAtr(i).Locate.X + wd & "," & xMemoAtr(i).Locate.Y & "," & MemoSave1(i)
+        Dim v As String = xMemoAtr(i).Locate.X + wd & "," & xMemoAtr(i).Locate.Y & "," & MemoSaveRecord(i)
         Try
             Using sw As New StreamWriter(NewFullPath, True)
                 sw.Write(v)

@@ -353,7 +353,7 @@ Partial Public Class DTM
                     End If
                 End If
             Next i
-            Sort2y(arrayI, maxX)
+            SortByY(arrayI, maxX)
         Loop
         Return xSortMax
     End Function
@@ -391,7 +391,7 @@ Partial Public Class DTM
                     i2 += 1
                 End If
             Next
-            Sort2s(memosort, i2)
+            SortByOrder(memosort, i2)
         End If
         ' Columns are scanned right to left in steps of WdMinA, starting from the right edge of
         ' the rightmost memo. A memo joins a column once its right edge passes the column
@@ -417,61 +417,57 @@ Partial Public Class DTM
                     End If
                 End If
             Next
-            Sort2y(arrayI, maxX)
+            SortByY(arrayI, maxX)
         Loop
         Return xSortMax
     End Function
-    Private Sub Sort2y(arrayI() As Integer, max As Integer)
+    Private Sub SortByY(arrayI() As Integer, max As Integer)
         Dim Lx(), i As Integer
         ReDim Lx(max)
         For i = 0 To max - 1
             Lx(i) = xMemoAtr(arrayI(i)).Locate.Y
         Next i
-        Sort0(arrayI, max, Lx)
+        SortAndAppend(arrayI, max, Lx)
     End Sub
-    Private Sub Sort2x(arrayI() As Integer, max As Integer)
+    Private Sub SortByX(arrayI() As Integer, max As Integer)
         Dim Lx(), i As Integer
         ReDim Lx(max)
         For i = 0 To max - 1
             Lx(i) = xMemoAtr(arrayI(i)).Locate.X
         Next i
-        Sort0(arrayI, max, Lx)
+        SortAndAppend(arrayI, max, Lx)
     End Sub
-    Private Sub Sort2s(arrayI() As Integer, max As Integer)
+    Private Sub SortByOrder(arrayI() As Integer, max As Integer)
         Dim Lx(), i As Integer
         ReDim Lx(max)
         For i = 0 To max - 1
             Lx(i) = xMemoAtr(arrayI(i)).Sort
         Next i
-        Sort0(arrayI, max, Lx)
+        SortAndAppend(arrayI, max, Lx)
     End Sub
     ''' <summary>
     ''' Selection sort, ascending on Lx, swapping aI in step with it. The sorted indices are then
     ''' appended to xSortI, so repeated calls build one ordered list column by column. With max of 0
     ''' or 1 nothing is swapped, but the entries are still appended.
     ''' </summary>
-    Private Sub Sort0(aI() As Integer, max As Integer, Lx() As Integer)
+    Private Sub SortAndAppend(aI() As Integer, max As Integer, Lx() As Integer)
         Dim i, j, K As Integer
-        With Me
-            For K = 0 To max - 2
-                j = Lx(K)
-                i = K
-                For h As Integer = K + 1 To max - 1
-                    If Lx(h) < j Then
-                        j = Lx(h)
-                        i = h
-                    End If
-                Next h
-                With Me
-                    j = Lx(K)
-                    Lx(K) = Lx(i)
-                    Lx(i) = j
-                    j = aI(K)
-                    aI(K) = aI(i)
-                    aI(i) = j
-                End With
-            Next K
-        End With
+        For K = 0 To max - 2
+            j = Lx(K)
+            i = K
+            For h As Integer = K + 1 To max - 1
+                If Lx(h) < j Then
+                    j = Lx(h)
+                    i = h
+                End If
+            Next h
+            j = Lx(K)
+            Lx(K) = Lx(i)
+            Lx(i) = j
+            j = aI(K)
+            aI(K) = aI(i)
+            aI(i) = j
+        Next K
         For i = 0 To max - 1
             xSortI(xSortMax) = aI(i)
             xSortMax += 1
@@ -506,7 +502,7 @@ Partial Public Class DTM
                 End If
             End If
         Next
-        Sort2y(arrayI, max)
+        SortByY(arrayI, max)
         ' Read again rather than reusing the values above, because MemoClosed may have moved
         ' Locate back to HidePos. The selection used the position before closing; placement uses
         ' the one after.
@@ -551,7 +547,7 @@ Partial Public Class DTM
                 End If
             End If
         Next
-        Sort2x(arrayI, max)
+        SortByX(arrayI, max)
         leftX = xMemoAtr(x).Locate.X '開始位置
         rightX = xMemoAtr(x).Locate.Y
         If xMemoAtr(x).Adjust = True Then

@@ -67,7 +67,7 @@ Partial Public Class DTM
                         End Select
                     End If
                     If 保存 = True Then
-                        SaveText0()
+                        SaveTextKeepTime()
                     End If
                 End If
                 ' The rename runs after the content save, so the content is written under the old
@@ -77,7 +77,7 @@ Partial Public Class DTM
         End If
     End Sub
 
-    Private Sub SaveText0()
+    Private Sub SaveTextKeepTime()
         Try
             ' The old timestamp is read before writing and put back only after a successful save,
             ' so an edit does not change the file's last-write time.
@@ -238,7 +238,7 @@ Partial Public Class DTM
             ' new extension, encrypted or plain.
             If 鍵処理 = True Then
                 System.Threading.Thread.Sleep(250)
-                SaveText0()
+                SaveTextKeepTime()
             End If
             Dim lc As Integer = FileList.SelectedIndex
             BoxFileListDisp()
