@@ -70,18 +70,16 @@ Partial Public Class DTM
                 End Select
             End If
 
-            Dim rtn As Boolean = True
             ' Modified is cleared only after the write has finished without an exception.
             TextBox.Modified = False
 
-            Return rtn
+            Return True
 
         Catch ex As System.IO.IOException
             ' The text is copied to the clipboard so the edits survive the failed write.
             MessageBox.Show("ファイルを保存できませんでした！" & vbLf & "編集内容はクリップボードにコピーしました。", "やばいですね☆", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Dim rtn As Boolean = False
-            If Not rtn Then ClipText(TextBox.Text)
-            Return rtn
+            ClipText(TextBox.Text)
+            Return False
         End Try
     End Function
 
@@ -682,7 +680,7 @@ Partial Public Class DTM
         FileListBox.SelectedIndex = FileListBox.IndexFromPoint(e.X, e.Y)
     End Sub
 
-    Private Sub ContextMenuStrip2_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Menu2.Opening
+    Private Sub Menu2_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Menu2.Opening
         ' Disabling the menu with no box open keeps xBoxNum >= 0 in the handlers below, which
         ' index xBox and MIBOX with it.
         If xBoxNum < 0 Then
@@ -750,7 +748,7 @@ Partial Public Class DTM
         ' ".." is offered only while the current path is below the box's top folder.
         If xBox(xBoxNum).Path.Length > xBox(xBoxNum).TopDir.Length Then
             MIDir(i) = New ToolStripMenuItem With {
-               .Name = "SubDir" & CStr(i),
+               .Name = "SubDir" & i,
                .Text = "..",
                .Image = xIcon.UPD
             }
@@ -765,7 +763,7 @@ Partial Public Class DTM
             ' such as x.files and x_files.
             If Not (f.EndsWith(".files") OrElse f.EndsWith("_files")) Then
                 MIDir(i) = New ToolStripMenuItem With {
-                   .Name = "SubDir" & CStr(i),
+                   .Name = "SubDir" & i,
                    .Text = f,
                    .Image = xIcon.NFOL
                    }

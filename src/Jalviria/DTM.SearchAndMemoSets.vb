@@ -13,14 +13,8 @@ Partial Public Class DTM
 
     Private Sub MIDir_Click(sender As Object, e As EventArgs)
 
-        Dim xFrdr As String
-        Dim xDnam As String
-        Dim c As Integer
-
-        xFrdr = CType(sender, ToolStripMenuItem).Name
-
         ' The item name is "SubDir" followed by its index into MIDir.
-        c = Integer.Parse(xFrdr.Replace("SubDir", ""))
+        Dim c As Integer = Integer.Parse(CType(sender, ToolStripMenuItem).Name.Replace("SubDir", ""))
 
 
         ' Item 0 labelled ".." goes up one level by cutting the path at its last backslash. Any
@@ -28,8 +22,7 @@ Partial Public Class DTM
         If c = 0 AndAlso MIDir(c).Text = ".." Then
             xBox(xBoxNum).Path = Strings.Left(xBox(xBoxNum).Path, xBox(xBoxNum).Path.LastIndexOf("\"))
         Else
-            xDnam = MIDir(c).Text
-            xBox(xBoxNum).Path = xBox(xBoxNum).Path & "\" & xDnam
+            xBox(xBoxNum).Path = xBox(xBoxNum).Path & "\" & MIDir(c).Text
         End If
 
         BoxFileListDisp()
@@ -180,7 +173,7 @@ Partial Public Class DTM
 
         ' Enter is swallowed so the name box never takes a newline, and focus moves to the body
         ' with the caret at its start.
-        If CStr(e.KeyChar) = vbCr Then
+        If e.KeyChar = vbCr Then
             e.Handled = True
             TextBox.Select()
             TextBox.SelectionStart = 0
@@ -445,7 +438,7 @@ Partial Public Class DTM
 
     Private Sub TextBox_Word_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBoxFind.KeyPress
 
-        If CStr(e.KeyChar) = vbCr Then
+        If e.KeyChar = vbCr Then
             e.Handled = True
             Search()
         End If

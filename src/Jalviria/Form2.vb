@@ -147,11 +147,7 @@ Friend Class Form2
         If Memo.xMemoAtr(xI).Hide AndAlso Not xShow Then Memo.MemoClosed(xI)
 
         ' Edit only when there is no URL, or when ClickURL finds no link at the click point.
-        If Not Memo.xMemoAtr(xI).Text.Contains("://") Then GoTo ortn
-        If Memo.ClickURL(xI, mPoint) Then GoTo skip
-ortn:
-        Memo.EditStick(xI, False)
-skip:
+        If Not Memo.xMemoAtr(xI).Text.Contains("://") OrElse Not Memo.ClickURL(xI, mPoint) Then Memo.EditStick(xI, False)
         If Not Memo.xTransparency.Used Then Return
         ' Hide-type memos keep their opacity on double-click.
         If Memo.xMemoAtr(xI).Hide Then Return
