@@ -2,7 +2,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' For tests whose job shows message boxes: runs act and closes each modal window it opens.
+''' For tests whose action shows message boxes: runs act and closes each modal window it opens.
 ''' </summary>
 Public Module Dialogs
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports Jalviria
 
 ''' <summary>
-''' Jalviria's sticky-note jobs through its Memo module, with a fresh memo folder for each test.
+''' Jalviria's sticky-note operations through its Memo module, with a fresh memo folder for each test.
 ''' </summary>
 Public Class MemoTests
     Private ReadOnly Main As DTM = Global.My.MyProject.Forms.DTM

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports garnetro
 
 ''' <summary>
-''' The notebook's file jobs, on a main window of their own whose BOX 1 and BOX 2 are fresh folders.
+''' The notebook's file operations, on a main window of their own whose BOX 1 and BOX 2 are fresh folders.
 ''' </summary>
 Public Class BoxTests
     Implements IDisposable

@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports garnetro
 
 ''' <summary>
-''' The sticky-note jobs, run on the program's default DTM (the one Form2 and Form3 reach) with a
+''' The sticky-note operations, run on the program's default DTM (the one Form2 and Form3 reach) with a
 ''' fresh memo folder for each test.
 ''' </summary>
 Public Class MemoTests
