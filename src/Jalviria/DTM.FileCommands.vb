@@ -761,7 +761,7 @@ Partial Public Class DTM
             f = s(h).Substring(s(h).LastIndexOf("\") + 1)
             ' Folders ending in ".files" or "_files" are skipped, which hides HTML asset folders
             ' such as x.files and x_files.
-            If Not (f.EndsWith(".files") OrElse f.EndsWith("_files")) Then
+            If Not IsResourceFolder(f) Then
                 MIDir(i) = New ToolStripMenuItem With {
                    .Name = "SubDir" & i,
                    .Text = f,

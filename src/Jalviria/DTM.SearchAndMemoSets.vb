@@ -40,7 +40,7 @@ Partial Public Class DTM
         Else
             xDIR = Directory.GetDirectories(xBox(xBoxNum).Path)
             For Each wD In xDIR
-                If Not (wD.EndsWith(".files") OrElse wD.EndsWith("_files")) Then
+                If Not IsResourceFolder(wD) Then
                     Return True
                 End If
             Next

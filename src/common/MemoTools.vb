@@ -27,6 +27,14 @@ Partial Public Class DTM
     End Function
 
     ''' <summary>
+    ''' A folder whose name ends in ".files" or "_files" holds an HTML page's resources; the
+    ''' subfolder lists leave it out.
+    ''' </summary>
+    Friend Function IsResourceFolder(path As String) As Boolean
+        Return path.EndsWith(".files") OrElse path.EndsWith("_files")
+    End Function
+
+    ''' <summary>
     ''' The text colour on background c: the memo font colour, or white on a dark colour.
     ''' </summary>
     Friend Function PenColor(c As Color) As Color

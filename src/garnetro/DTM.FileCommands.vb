@@ -315,7 +315,7 @@ Partial Public Class DTM
             Dim FN As String = D(i).Substring(D(i).LastIndexOf("\") + 1)
             ' Folders ending in ".files" or "_files" are treated as HTML resource folders and
             ' hidden. DispSubDir uses the same rule.
-            If Not (FN.EndsWith(".files") OrElse FN.EndsWith("_files")) Then
+            If Not IsResourceFolder(FN) Then
                 MIDir(n) = New ToolStripMenuItem() With {.Name = "SubDir" & n, .Text = FN, .Image = xIcon.NFOL}
                 サブフォルダMI.DropDownItems.Add(MIDir(n))
                 AddHandler MIDir(n).Click, AddressOf MIDir_Click
@@ -344,7 +344,7 @@ Partial Public Class DTM
         If xBox(xBoxNum).Path <> xBox(xBoxNum).TopDir Then Return True
         Dim D() As String = IO.Directory.GetDirectories(xBox(xBoxNum).Path)
         For i As Integer = 0 To D.Length - 1
-            If Not (D(i).EndsWith(".files") OrElse D(i).EndsWith("_files")) Then Return True
+            If Not IsResourceFolder(D(i)) Then Return True
         Next
         Return False
     End Function
