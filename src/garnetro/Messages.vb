@@ -24,7 +24,7 @@ Friend Class WakeTarget
 End Class
 
 ''' <summary>
-''' The short help text; Show shows it.
+''' The short help text, which Show displays.
 ''' </summary>
 Friend Class HelpMessage
     Friend Text As String
