@@ -521,16 +521,7 @@ Partial Public Class DTM
         bf += "位置，色，自動整列，1行表示，前面起動，作成日時，倍率(\n画像)，透明度(終了時)，ソート順" & vbCrLf
 
         For i As Integer = 0 To xMemo.Max - 1
-            If xMemoAtr(i).Adjust Then
-                If xMemoAtr(i).ImgFlg Then
-                    ' Image notes save the aligned minimum width instead of the form width.
-                    wd = xMemo.WdMinA
-                Else
-                    wd = xMemoForm(i).Width
-                End If
-            Else
-                wd = 0
-            End If
+            wd = SavedWidth(i)
             ' Shown notes that are aligned or hidden save HidePos instead of their current
             ' position.
             If xMemoAtr(i).ShowFlg AndAlso (xMemoAtr(i).Adjust OrElse xMemoAtr(i).Hide) Then
@@ -589,6 +580,14 @@ Partial Public Class DTM
         MemoSave = OK
     End Function
 
+    ''' <summary>
+    ''' The width the memo file adds to an X position: 0 for a free note, the form width for an
+    ''' aligned one, and for an aligned image note the aligned minimum width instead.
+    ''' </summary>
+    Private Function SavedWidth(i As Integer) As Integer
+        If Not xMemoAtr(i).Adjust Then Return 0
+        Return If(xMemoAtr(i).ImgFlg, xMemo.WdMinA, xMemoForm(i).Width)
+    End Function
     Friend Function MemoSaveRecord(i As Integer) As String
         Dim bf As String
         ' After X and Y, the fields are read back as indexes 2 to 11: R, G, B, Adjust, Hide, TopS,
@@ -638,7 +637,7 @@ Partial Public Class DTM
 
         ' The record uses the same layout as MemoSave, and appending it works because MemoRead
         ' counts records instead of trusting the stored count.
-        Dim wd As Integer = If(Not xMemoAtr(i).Adjust, 0, If(xMemoAtr(i).ImgFlg, xMemo.WdMinA, xMemoForm(i).Width))
+        Dim wd As Integer = SavedWidth(i)
         Dim v As String = xMemoAtr(i).Locate.X + wd & "," & xMemoAtr(i).Locate.Y & "," & MemoSaveRecord(i)
         Try
             Using sw As New StreamWriter(NewFullPath, True)
